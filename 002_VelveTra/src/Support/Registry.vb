@@ -1,0 +1,33 @@
+Namespace Support
+Public Class Registry
+
+    ''' <summary>
+    ''' The key is opened writable under HKEY_CURRENT_USER. A missing key returns an empty string,
+    ''' but a missing value name returns Nothing from GetValue.
+    ''' </summary>
+    Function GetRegistryKey(ByVal tstrRegKey As String, ByVal tstrRegName As String) As String
+        Dim lobjRegistryKey As Microsoft.Win32.RegistryKey
+
+        lobjRegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(tstrRegKey, True)
+
+        If lobjRegistryKey Is Nothing Then
+            Return ""
+        Else
+            Return lobjRegistryKey.GetValue(tstrRegName)
+        End If
+
+    End Function
+
+    Sub SetRegistryKey(ByVal tstrRegKey As String, ByVal tstrRegName As String, ByVal tstrRegValue As String)
+        Dim lobjRegistryKey As Microsoft.Win32.RegistryKey
+
+        ' CreateSubKey opens the key if it exists and creates it otherwise, so this works on first
+        ' use.
+        lobjRegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(tstrRegKey)
+
+        lobjRegistryKey.SetValue(tstrRegName, tstrRegValue)
+
+    End Sub
+
+End Class
+End Namespace
