@@ -1,0 +1,32 @@
+-- Stand-in company file for SystemSettings/QuickBooksInterface.vb: the lists it looks up and the
+-- tables it inserts into, with the columns it names. setup.sh runs this through the ODBC driver.
+CREATE TABLE Customer (ListID TEXT PRIMARY KEY, Name TEXT, ParentRefListID TEXT);
+CREATE TABLE Item (ListID TEXT PRIMARY KEY, FullName TEXT);
+CREATE TABLE TaxCode (ListID TEXT PRIMARY KEY, Name TEXT);
+CREATE TABLE Terms (ListID TEXT PRIMARY KEY, Name TEXT);
+CREATE TABLE Vendor (ListID TEXT PRIMARY KEY, Name TEXT);
+CREATE TABLE Employee (ListID TEXT PRIMARY KEY, Name TEXT);
+CREATE TABLE Account (ListID TEXT PRIMARY KEY, Name TEXT);
+CREATE TABLE ItemService (ListID TEXT PRIMARY KEY, Name TEXT);
+CREATE TABLE PayrollItemWage (ListID TEXT PRIMARY KEY, Name TEXT);
+CREATE TABLE BillItemLine (VendorRefListID TEXT, APAccountRefListID TEXT, TxnDate TEXT, DueDate TEXT, RefNumber TEXT, TermsRefListID TEXT, Memo TEXT, ItemLineItemRefListID TEXT, ItemLineDesc TEXT, ItemLineQuantity REAL, ItemLineCost REAL, ItemLineAmount REAL, ItemLineCustomerRefListID TEXT, ItemLineTaxCodeRefListID TEXT, ExchangeRate REAL, FQSaveToCache INTEGER);
+CREATE TABLE InvoiceLine (CustomerRefListID TEXT, ARAccountRefListID TEXT, TxnDate TEXT, RefNumber TEXT, BillAddressAddr1 TEXT, BillAddressAddr2 TEXT, BillAddressAddr3 TEXT, BillAddressAddr4 TEXT, BillAddressPostalCode TEXT, ShipAddressAddr1 TEXT, ShipAddressAddr2 TEXT, ShipAddressAddr3 TEXT, ShipAddressAddr4 TEXT, ShipAddressPostalCode TEXT, PONumber TEXT, TermsRefListID TEXT, ShipDate TEXT, Memo TEXT, InvoiceLineItemRefListID TEXT, InvoiceLineTaxCodeRefListID TEXT, InvoiceLineDesc TEXT, InvoiceLineQuantity REAL, InvoiceLineRate REAL, InvoiceLineAmount REAL, ExchangeRate REAL, FQSaveToCache INTEGER);
+CREATE TABLE TimeTracking (EntityRefListID TEXT, DurationMinutes INTEGER, TxnDate TEXT, CustomerRefListID TEXT, ItemServiceRefListID TEXT, PayrollItemWageRefListID TEXT);
+INSERT INTO Customer VALUES ('80000001-1765000001', 'Harbour Construction Ltd', NULL);
+INSERT INTO Customer VALUES ('80000002-1765000002', 'Quay Warehouse', '80000001-1765000001');
+INSERT INTO Customer VALUES ('80000003-1765000003', 'Millbrook Farms', NULL);
+INSERT INTO Item VALUES ('80000011-1765000011', 'Steel:Beams');
+INSERT INTO Item VALUES ('80000012-1765000012', 'Steel:Plate');
+INSERT INTO Item VALUES ('80000013-1765000013', 'Fabrication');
+INSERT INTO TaxCode VALUES ('80000021-1765000021', 'S');
+INSERT INTO TaxCode VALUES ('80000022-1765000022', 'Z');
+INSERT INTO Terms VALUES ('80000031-1765000031', 'Net 30');
+INSERT INTO Terms VALUES ('80000032-1765000032', 'Due on receipt');
+INSERT INTO Vendor VALUES ('80000041-1765000041', 'Northern Steel Supplies');
+INSERT INTO Employee VALUES ('80000051-1765000051', 'Anna Kowalski');
+INSERT INTO Employee VALUES ('80000052-1765000052', 'Tom Reilly');
+INSERT INTO Account VALUES ('80000061-1765000061', 'Accounts Payable');
+INSERT INTO Account VALUES ('80000062-1765000062', 'Accounts Receivable');
+INSERT INTO ItemService VALUES ('80000071-1765000071', 'Welding');
+INSERT INTO ItemService VALUES ('80000072-1765000072', 'Site Erection');
+INSERT INTO PayrollItemWage VALUES ('80000081-1765000081', 'Hourly Pay');
