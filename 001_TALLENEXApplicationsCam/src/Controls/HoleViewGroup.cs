@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using TALLENEX.Shared.StruCad;
 using System.ComponentModel;
-using Infragistics.Win.UltraWinGrid;
 using TALLENEX.Shared.Geometry;
 using System.Windows.Forms;
 

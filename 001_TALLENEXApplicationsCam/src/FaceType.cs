@@ -1,0 +1,13 @@
+namespace TALLENEX.Applications.Cam
+{
+	/// <summary>
+	/// The face of a piece a feature lies on.
+	/// </summary>
+	public enum FaceType
+	{
+		WebFront,
+		WebRear,
+		TopFlange,
+		BotFlange
+	}
+}

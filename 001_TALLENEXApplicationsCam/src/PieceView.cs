@@ -1,0 +1,81 @@
+namespace TALLENEX.Applications.Cam
+{
+	using System.Collections.Generic;
+	using TALLENEX.Shared.Geometry;
+	using TALLENEX.Shared.StruCad;
+
+	/// <summary>
+	/// A piece as the CAM view shows it: its section, its faces (profile views) with their holes.
+	/// </summary>
+	public partial class PieceView
+	{
+		private readonly Piece mOriginalPiece;
+		private readonly ShapeType mShapeType;
+		private readonly Dictionary<FaceType, ProfileView> mProfileViews = new Dictionary<FaceType, ProfileView>();
+		private readonly Dictionary<FaceType, DimensionalReference> mHoleReferencePoints = new Dictionary<FaceType, DimensionalReference>();
+
+		public PieceView(Piece originalPiece, ShapeType shapeType)
+		{
+			mOriginalPiece = originalPiece;
+			mShapeType = shapeType;
+			Section section = originalPiece.Section;
+			mProfileViews[FaceType.WebFront] = new ProfileView(FaceType.WebFront, section.WebThickness);
+			mProfileViews[FaceType.WebRear] = new ProfileView(FaceType.WebRear, section.WebThickness);
+			mProfileViews[FaceType.TopFlange] = new ProfileView(FaceType.TopFlange, section.FlangeThickness);
+			mProfileViews[FaceType.BotFlange] = new ProfileView(FaceType.BotFlange, section.FlangeThickness);
+			foreach (FaceType face in mProfileViews.Keys)
+				mHoleReferencePoints[face] = DimensionalReference.Bottom;
+		}
+
+		/// <summary>The piece the view was made from.</summary>
+		public Piece OriginalPiece { get { return mOriginalPiece; } }
+
+		/// <summary>The section shape.</summary>
+		public ShapeType ShapeType { get { return mShapeType; } }
+
+		/// <summary>The edge each face's hole positions are shown from.</summary>
+		public Dictionary<FaceType, DimensionalReference> HoleReferencePoints { get { return mHoleReferencePoints; } }
+
+		/// <summary>The holes of every face.</summary>
+		public List<HoleView> Holes
+		{
+			get
+			{
+				List<HoleView> holes = new List<HoleView>();
+				foreach (ProfileView profile in mProfileViews.Values)
+					holes.AddRange(profile.Holes);
+				return holes;
+			}
+		}
+
+		/// <summary>The view of one face.</summary>
+		public ProfileView GetProfileView(FaceType face)
+		{
+			return mProfileViews[face];
+		}
+
+		/// <summary>Whether hole positions on the face are shown mirrored, measured from its top edge.</summary>
+		public bool FlipHoleForDisplay(FaceType face)
+		{
+			return mHoleReferencePoints[face] == DimensionalReference.Top;
+		}
+
+		/// <summary>
+		/// A point of a face in the view's plane, where the faces lie unfolded one above the other:
+		/// bottom flange, web (front and rear), top flange.
+		/// </summary>
+		public Vector2 ConvertProfilePointToGlobalPoint(FaceType face, Vector2 point)
+		{
+			Section section = mOriginalPiece.Section;
+			switch (face)
+			{
+				case FaceType.BotFlange:
+					return point;
+				case FaceType.TopFlange:
+					return point + new Vector2(0, section.Width + section.Depth);
+				default:
+					return point + new Vector2(0, section.Width);
+			}
+		}
+	}
+}
