@@ -135,10 +135,10 @@ namespace TALLENEX.Applications.Cam.Drawing
 				// affects PositionY on every instance of this type, not just this one.
 				ReadOnlyAttribute attr = (ReadOnlyAttribute)descriptor.Attributes[typeof(ReadOnlyAttribute)];
 				FieldInfo fld = attr.GetType().GetField("isReadOnly", 
+					BindingFlags.NonPublic | BindingFlags.Instance) ?? attr.GetType().GetField("<IsReadOnly>k__BackingField",
 					BindingFlags.NonPublic | BindingFlags.Instance);
-				// Depends on the private field name "isReadOnly"; if that field is renamed, fld is
-				// null and this line throws. RefreshProperties.All makes the grid pick up the
-				// change.
+				// The private field is "isReadOnly" on .NET Framework and the property's backing
+				// field on Mono. RefreshProperties.All makes the grid pick up the change.
 				fld.SetValue(attr, mCentreY) ;
 			}
 		}
