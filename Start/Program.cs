@@ -17,6 +17,7 @@ namespace Start
 
         static readonly Dictionary<string, Command> Commands = new Dictionary<string, Command>
         {
+            { "holes", new Command("PIECE.nc1", HolesCommand.Run) },
         };
 
         public static int Main(string[] args)
