@@ -160,6 +160,9 @@ namespace TALLENEX.DstvReader
                 if (fields[i].EndsWith("l"))
                 {
                     hole.TypeOfHole = DstvHole.HoleType.Slotted;
+                    // Then the slot's length, width and angle.
+                    hole.SlotLength = i + 1 < fields.Length ? Number(fields[i + 1]) : 0;
+                    hole.SlotAngle = i + 3 < fields.Length ? Number(fields[i + 3]) : 0;
                 }
             }
             return hole;

@@ -20,6 +20,13 @@ namespace AC.DSTV
         public double Diameter { get; set; }
 
         /// <summary>
+        /// A slotted hole's length between the centres of its ends, and its angle in degrees.
+        /// </summary>
+        public double SlotLength { get; set; }
+
+        public double SlotAngle { get; set; }
+
+        /// <summary>
         /// A hole of diameter 0 is a pop mark.
         /// </summary>
         public bool IsAPopMark()
