@@ -79,7 +79,7 @@ namespace Start
                 items.Add(new CreateHoleView(new CamControl(piece), holes[0]));
             }
 
-            var grid = new PropertyGrid { Dock = DockStyle.Fill };
+            var grid = new PropertyGrid { Dock = DockStyle.Fill, PropertySort = PropertySort.Categorized };
             var list = new ListBox { Dock = DockStyle.Left, Width = 520 };
             list.Items.AddRange(names.ToArray());
             list.SelectedIndexChanged += (sender, e) => grid.SelectedObject = items[list.SelectedIndex];
