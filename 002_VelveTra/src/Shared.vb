@@ -1,3 +1,4 @@
+Namespace Support
 ''' <summary>
 ''' These are shared fields, so every caller in the process reads and changes one copy.
 ''' </summary>
@@ -12,3 +13,4 @@ Public Class [Shared]
     Public Shared ProxyDomain As String = ""
 
 End Class
+End Namespace

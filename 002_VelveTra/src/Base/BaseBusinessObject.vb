@@ -547,7 +547,7 @@ Public MustInherit Class BaseBusinessObject
 
 #Region " User Defined Fields "
 
-    Public Overridable Function GetWhereUsed(ByVal pFieldName As String, ByVal pFieldID) As DataSet
+    Public Overridable Function GetWhereUsed(ByVal pFieldName As String, ByVal pFieldID As Object) As DataSet
         Dim tobjDataSet As DataSet
         Dim tobjDatabase As Database
 

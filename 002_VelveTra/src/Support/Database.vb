@@ -743,10 +743,16 @@ Public Class Database
 
     End Sub
     ''' <summary>
+    ''' Runs the procedure and returns its result sets.
+    ''' </summary>
+    Public Function Execute() As DataSet
+        Return CType(Execute(ResultType.DataSet), DataSet)
+    End Function
+    ''' <summary>
     ''' Like the stream version, but it collects every row's bytes into one array and runs with no
     ''' command timeout.
     ''' </summary>
-    Public Function Execute() As Byte()
+    Public Function ExecuteBytes() As Byte()
         ' Output to a stream
         ' Used for Binary document streams
         Dim tobjDataReader As SqlDataReader = Nothing
