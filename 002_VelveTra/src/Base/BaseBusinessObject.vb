@@ -373,6 +373,7 @@ Public MustInherit Class BaseBusinessObject
                 rtnds = Nothing
                 
             End While
+            success = True
         Catch ex As Exception
             ' A failure in any batch ends the loop, and the records after it are not sent. The
             ' Finally block still writes the errors and duplicates gathered up to that point.
@@ -401,6 +402,7 @@ Public MustInherit Class BaseBusinessObject
             End If
             sw = Nothing
         End Try
+        Return success
     End Function
 
     Public Overridable Function Export(Optional ByVal pstrID As String = "") As String
