@@ -56,7 +56,7 @@ namespace BrivoRixRemoteConnection
             var result = new Result();
             Execute(name, parameters, result);
             result.Tables.AcceptChanges();
-            string value = result.Scalar == null ? "" : ", value " + Shorten(result.Scalar);
+            string returned = result.Scalar == null ? "" : ", value " + Shorten(result.Scalar);
             if (result.Scalar == null && result.Tables.Tables.Count > 0 && result.Tables.Tables[0].Rows.Count > 0)
                 result.Scalar = result.Tables.Tables[0].Rows[0][0];
             if (result.Scalar is DBNull) result.Scalar = null;
@@ -71,7 +71,7 @@ namespace BrivoRixRemoteConnection
             string answer = result.Tables.Tables.Count == 0 ? "empty"
                 : string.Join(", ", result.Tables.Tables.Cast<DataTable>().Select(t => t.TableName + " " + t.Rows.Count + " rows"));
             Console.WriteLine("{0}({1}) -> {2}{3}", name,
-                string.Join(", ", parameters.Select(p => "@" + p.Key + "=" + Shorten(p.Value))), answer, value);
+                string.Join(", ", parameters.Select(p => "@" + p.Key + "=" + Shorten(p.Value))), answer, returned);
             return result;
         }
 
