@@ -391,11 +391,10 @@ Namespace SystemSettings
                             strSQLStatement &= Format(drPurchaseInvoice("Rate"), "0.00") & ","
                             strSQLStatement &= Format(drPurchaseInvoice("Value"), "0.00") & ","
 
-                            If IsNothing(m_dtDataToExport.Columns("Contract")) = False Then
                                 ' A set Contract is resolved as a job under the row's Customer, so
                                 ' Customer must also be filled. Otherwise the Customer alone is
                                 ' used, and with neither set an empty ListID is sent.
-                                If IsDBNull(drPurchaseInvoice("Contract")) = False Then
+                                If IsNothing(m_dtDataToExport.Columns("Contract")) = False AndAlso IsDBNull(drPurchaseInvoice("Contract")) = False Then
                                     'If contractName is not null then it's a job
                                     strSQLStatement &= "'" & Me.GetJobListID(drPurchaseInvoice("Contract"), drPurchaseInvoice("Customer")) & "',"
                                 ElseIf IsDBNull(drPurchaseInvoice("Customer")) = False Then
@@ -405,7 +404,6 @@ Namespace SystemSettings
                                     'No Contract or Customer
                                     strSQLStatement &= "'',"
                                 End If
-                            End If
 
                             strSQLStatement &= "'" & Me.GetItemTaxCodeListID(drPurchaseInvoice("TaxCode")) & "',"
                             strSQLStatement += drPurchaseInvoice("ExchangeRate") & ","
@@ -489,17 +487,15 @@ Namespace SystemSettings
                             strSQLStatement &= "?,"
                             strSQLStatement &= "?,"
                             strSQLStatement &= "?)"
-                            If IsNothing(m_dtDataToExport.Columns("Contract")) = False Then
                                 ' Contract takes precedence over Customer here as well. Without a
                                 ' Contract the Customer column must hold a known name, or the
                                 ' lookup throws.
-                                If IsDBNull(drSalesInvoice("Contract")) = False Then
+                                If IsNothing(m_dtDataToExport.Columns("Contract")) = False AndAlso IsDBNull(drSalesInvoice("Contract")) = False Then
                                     'If contractName is not null then it's a job
                                     pmCustomer = New OdbcParameter("@Customer", Me.GetJobListID(drSalesInvoice("Contract"), drSalesInvoice("Customer")))
                                 Else
                                     pmCustomer = New OdbcParameter("@Customer", GetCustomerListID(drSalesInvoice("Customer")))
                                 End If
-                            End If
 
                             Dim pmARAccountRefListID As New OdbcParameter("@ARAccountRefListID", Me.GetAccountCodesListID(drSalesInvoice("AccountCode")))
                             ' Every value in this branch, including the ListIDs and dates, is
@@ -577,7 +573,7 @@ Namespace SystemSettings
                             ' "90".
                             Dim pmMinutes As New OdbcParameter("@Minutes", Format(drTimesheets("Minutes"), "0"))
                             Dim pmTimesheetDate As New OdbcParameter("@Date", "{d'" & Format(DateTime.Parse(drTimesheets("TimesheetDate")), "yyyy-MM-dd") & "'}")
-                            If Me.GetCustomerListID(drTimesheets("Customer")) = String.Empty Then
+                            If IsDBNull(drTimesheets("Contract")) Then
                                 pmCustomer = New OdbcParameter("@CustomerRefListID", Me.GetCustomerListID(drTimesheets("Customer")))
                             Else
                                 pmCustomer = New OdbcParameter("@CustomerRefListID", Me.GetJobListID(drTimesheets("Contract"), drTimesheets("Customer")))
