@@ -1,8 +1,8 @@
 using System;
 using System.Collections.Generic;
 using AC.DSTV;
-using AC.DSTV.LineTravel;
 using AC.StruCam;
+using DstvUtility = AC.DSTV.DstvUtility;
 using ObteVel.CoordinateSystem;
 using ObteVel.EntityClasses;
 using ObteVel.Enums;
@@ -14,7 +14,7 @@ namespace ObteVel
 {
 	/// <summary>
 	/// Maps one detailing piece to a machine piece; create one instance per piece, since Map fills
-	/// a fresh FenicePiece from the data passed in.
+	/// a fresh AlsavanPiece from the data passed in.
 	/// </summary>
 	public class MapDstvPieceToFenicePiece
 	{
@@ -23,7 +23,7 @@ namespace ObteVel
 		private readonly IMachineParameters _machineParameters;
 		private readonly string _contract;
 		private readonly string _mark;
-		private IFeniceCoordinateSystem feniceCoordinateSystem;
+		private IAlsavanCoordinateSystem feniceCoordinateSystem;
 		private readonly TrimScribes trimScribes;
 
 		/// <summary>
@@ -43,9 +43,9 @@ namespace ObteVel
 		}
 		#endregion
 
-		public FenicePiece Map()
+		public AlsavanPiece Map()
 		{
-			var piece = new FenicePiece();
+			var piece = new AlsavanPiece();
 			// Set before the Create steps run, because it depends on the header shape.
 			feniceCoordinateSystem = FactoryShapeChoice.GetShapeObject(_data.Header);
 			CreateHeaderData(_data, piece);
@@ -60,7 +60,7 @@ namespace ObteVel
 			return piece;
 		}
 
-		private void CreateScribeData(DstvData dstvData, FenicePiece piece)
+		private void CreateScribeData(DstvData dstvData, AlsavanPiece piece)
 		{
 			var dstvHeader = dstvData.Header;
 			var mitres = new Mitres(dstvHeader.WebStartMitre, dstvHeader.WebEndMitre);
@@ -75,7 +75,7 @@ namespace ObteVel
 
 			// Scribe X values use the same origin offset as holes, so both share one X origin
 			// along the length.
-			var originOffset = FenicePieceProperties.CalculateOriginOffset(dstvHeader.ProfileHeight, mitres);
+			var originOffset = AlsavanPieceProperties.CalculateOriginOffset(dstvHeader.ProfileHeight, mitres);
 
 			if (trimmedContours.Count > 0)
 			{
@@ -83,15 +83,15 @@ namespace ObteVel
 			}
 		}
 
-		private void ConvertDstvMarkContourToFeniceContour(FenicePiece piece, List<DstvScribeContour> trimmedContours, double originOffset, DstvHeader header)
+		private void ConvertDstvMarkContourToFeniceContour(AlsavanPiece piece, List<DstvScribeContour> trimmedContours, double originOffset, DstvHeader header)
 		{
 			foreach (var contour in trimmedContours)
 			{
 				var dstvFace = contour.Face;
 				var plateHeight = GetPlateHeight(dstvFace, header);
-				var faceCode = ObteVel.GetFeniceFaceCode(header.Shape, dstvFace);
+				var faceCode = ObteVel.GetAlsavanFaceCode(header.Shape, dstvFace);
 				var toolset = GetToolSet(faceCode, _machineParameters);
-				var scribeData = new FeniceScribeData
+				var scribeData = new AlsavanScribeData
 				                 	{
 				                 		Face = faceCode				                 		
 				                 	};
@@ -109,7 +109,7 @@ namespace ObteVel
 						var X = scribePoint.X - originOffset;
 						var Y = GetHoleYValue(header.Shape, plateHeight, dstvFace, scribePoint.Y);
 
-						var fenicePoints = new FeniceScribePoints
+						var fenicePoints = new AlsavanScribePoints
 						                   	{
 						                   		X = X,
 						                   		Y = Y
@@ -168,7 +168,7 @@ namespace ObteVel
 			return containPointsOnly;
 		}
 
-		private void CreateMarkData(DstvData dstvData, FenicePiece piece)
+		private void CreateMarkData(DstvData dstvData, AlsavanPiece piece)
 		{
 			// Only the first stamp becomes the piece mark; any later stamps are ignored.
 			if (dstvData.StampLists.Count > 0)
@@ -185,7 +185,7 @@ namespace ObteVel
 			}
 		}
 
-		private static void CreateMaterialData(DstvData data, FenicePiece piece)
+		private static void CreateMaterialData(DstvData data, AlsavanPiece piece)
 		{
 			// Dictionary.Add throws on a duplicate key, so each Create step may run only once per
 			// piece.
@@ -194,7 +194,7 @@ namespace ObteVel
 		}
 
 
-		private static void CreateProfileData(DstvData data, FenicePiece piece)
+		private static void CreateProfileData(DstvData data, AlsavanPiece piece)
 		{
 			var sectionCode = ObteVel.GetSectionCode(data.Header.Shape);
 			piece.Profile._TextParameters.Add("CP", sectionCode.ToString());
@@ -209,7 +209,7 @@ namespace ObteVel
 
 		}
 
-		private void CreateHeaderData(DstvData data, FenicePiece piece)
+		private void CreateHeaderData(DstvData data, AlsavanPiece piece)
 		{
 			DstvHeader dstv = data.Header;
 			piece.Header._IntegerParameters.Add("QI", dstv.Quantity);
@@ -224,7 +224,7 @@ namespace ObteVel
 			var mitres = new Mitres(dstv.WebStartMitre, dstv.WebEndMitre);
 			// Length is measured against the stationary vice, so it depends on the web mitres and
 			// profile height, not only the detailed length.
-			var length = FenicePieceProperties.CalculateLengthOfPieceAgainstStationaryVice(dstv.Length, dstv.ProfileHeight, mitres);
+			var length = AlsavanPieceProperties.CalculateLengthOfPieceAgainstStationaryVice(dstv.Length, dstv.ProfileHeight, mitres);
 			piece.Header._NumericParameters.Add("LP", length);
 
 			piece.Header._NumericParameters.Add("RAI", dstv.WebStartMitre);
@@ -234,11 +234,11 @@ namespace ObteVel
 			
 		}
 
-		private void CreateHoleData(DstvData data, FenicePiece piece)
+		private void CreateHoleData(DstvData data, AlsavanPiece piece)
 		{
 			DstvHeader header = data.Header;
 			var mitres = new Mitres(header.WebStartMitre, header.WebEndMitre); 
-			var xValueOffset = FenicePieceProperties.CalculateOriginOffset(header.ProfileHeight, mitres);
+			var xValueOffset = AlsavanPieceProperties.CalculateOriginOffset(header.ProfileHeight, mitres);
 			
 			foreach (DstvHole hole in data.Holes)
 			{
@@ -248,7 +248,7 @@ namespace ObteVel
 					// worked out.
 					ObtainSharableFaceIfNeeded(hole, header);
 
-					var holeCode = ObteVel.GetFeniceFaceCode(data.Header.Shape, hole.Face);
+					var holeCode = ObteVel.GetAlsavanFaceCode(data.Header.Shape, hole.Face);
 					var toolSet = GetToolSet(holeCode, _machineParameters);
 
 					if (toolSet != null)
@@ -299,6 +299,7 @@ namespace ObteVel
 					case DstvUtility.Shape.FlatBar:
 						break;
 					case DstvUtility.Shape.Sigma:
+					case DstvUtility.Shape.RHS:
 						break;
 					case DstvUtility.Shape.Channel:
 					case DstvUtility.Shape.Beam:
@@ -341,22 +342,22 @@ namespace ObteVel
 		}
 
 
-		private ToolSet GetToolSet(Enums.FeniceFace holeCode, IMachineParameters parameters)
+		private ToolSet GetToolSet(Enums.AlsavanFace holeCode, IMachineParameters parameters)
 		{
 			ToolSet toolSet = null;
 
 			switch (holeCode)
 			{
-				case Enums.FeniceFace.A:
+				case Enums.AlsavanFace.A:
 					toolSet = parameters.GetBottomFlangeToolSet();
 					break;
-				case Enums.FeniceFace.B:
+				case Enums.AlsavanFace.B:
 					toolSet = parameters.GetTopFlangeToolSet();
 					break;
-				case Enums.FeniceFace.C:
+				case Enums.AlsavanFace.C:
 					toolSet = parameters.GetWebToolSet();
 					break;
-				case Enums.FeniceFace.D:
+				case Enums.AlsavanFace.D:
 					toolSet = parameters.GetRearWebToolSet();
 					break;
 			}

@@ -2,6 +2,7 @@ using System;
 using System.IO;
 
 using ObteVel.EntityClasses;
+using ObteVel.Interfaces;
 
 namespace FeniceWriter
 {
@@ -14,11 +15,11 @@ namespace FeniceWriter
 
         public string Contract { get; set; }
 
-        private readonly IFeniceParameters outputOptions;
+        private readonly IAlsavanParameters outputOptions;
 
-        private readonly FeniceData data;
+        private readonly AlsavanData data;
 
-        public FeniceWriter(FeniceData data, string contract, string mark, IFeniceParameters outputParameters)
+        public FeniceWriter(AlsavanData data, string contract, string mark, IAlsavanParameters outputParameters)
         {
             Contract = contract;
             Mark = mark;
@@ -88,7 +89,7 @@ namespace FeniceWriter
         private void ProcessProfile(StreamWriter streamOutputFile)
         {
             // Every piece is taken to share the first piece's profile and material.
-            FenicePiece piece = data.Pieces[0];
+            AlsavanPiece piece = data.Pieces[0];
 
             piece.Profile.Write(streamOutputFile, outputOptions.NumberOfDecimalPlaces);
 
@@ -109,7 +110,7 @@ namespace FeniceWriter
 
         private void ProcessPieces(StreamWriter streamOutputFile)
         {
-            foreach (FenicePiece piece in data.Pieces)
+            foreach (AlsavanPiece piece in data.Pieces)
             {
                 OutputPiece(piece, streamOutputFile);
             }
@@ -119,7 +120,7 @@ namespace FeniceWriter
         /// Each piece block opens with its marker, then header, holes, mark, and the optional
         /// scribe and macro sections in that order.
         /// </summary>
-        private void OutputPiece(FenicePiece piece, StreamWriter streamOutputFile)
+        private void OutputPiece(AlsavanPiece piece, StreamWriter streamOutputFile)
         {
             streamOutputFile.WriteLine("[[PCS]]");
 
@@ -137,7 +138,7 @@ namespace FeniceWriter
             }
         }
 
-        private void OutputHoleData(StreamWriter streamOutputFile, FenicePiece piece)
+        private void OutputHoleData(StreamWriter streamOutputFile, AlsavanPiece piece)
         {
             foreach (FeniceHole hole in piece.HoleList)
             {
@@ -157,22 +158,22 @@ namespace FeniceWriter
             }
         }
 
-        private void OutputMacros(StreamWriter streamOutputFile, FenicePiece piece)
+        private void OutputMacros(StreamWriter streamOutputFile, AlsavanPiece piece)
         {
-            foreach (FeniceMacro macro in piece.Macros)
+            foreach (AlsavanMacro macro in piece.Macros)
             {
                 macro.Write(streamOutputFile, outputOptions.NumberOfDecimalPlaces);
             }
         }
 
-        private void OutputMarkData(StreamWriter streamOutputFile, FenicePiece piece)
+        private void OutputMarkData(StreamWriter streamOutputFile, AlsavanPiece piece)
         {
             piece.Mark.Write(streamOutputFile, outputOptions.NumberOfDecimalPlaces);
         }
 
-        private void OutputScribeData(StreamWriter streamOutputFile, FenicePiece piece)
+        private void OutputScribeData(StreamWriter streamOutputFile, AlsavanPiece piece)
         {
-            foreach (FeniceScribeData holeData in piece.ScribeData)
+            foreach (AlsavanScribeData holeData in piece.ScribeData)
             {
                 holeData.Write(streamOutputFile, outputOptions.NumberOfDecimalPlaces);
             }

@@ -5,7 +5,7 @@ using ObteVel.Interfaces;
 
 namespace ObteVel.CoordinateSystem
 {
-	class PlateCoordinateSystem : CoordinateSystemBase, IFeniceCoordinateSystem
+	class PlateCoordinateSystem : CoordinateSystemBase, IAlsavanCoordinateSystem
 	{
 		private readonly DstvHeader header;
 		

@@ -6,7 +6,7 @@ using ObteVel.Interfaces;
 
 namespace ObteVel.CoordinateSystem
 {
-	class UBShapeCoordinateSystem : CoordinateSystemBase, IFeniceCoordinateSystem
+	class UBShapeCoordinateSystem : CoordinateSystemBase, IAlsavanCoordinateSystem
 	{
 		private readonly DstvHeader header;
 		
@@ -59,7 +59,7 @@ namespace ObteVel.CoordinateSystem
 			{
 				case Face.TopFlange:
 				case Face.BottomFlange:
-					topScribeLimit = edgeLimit;
+					topScribeLimit = header.FlangeWidth - edgeLimit;
 					break;
 
 

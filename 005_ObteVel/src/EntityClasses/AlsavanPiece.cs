@@ -16,11 +16,11 @@ namespace ObteVel.EntityClasses
 
         public PieceHeader Header { get; set; }
 
-        public List<AlsavanHole> HoleList { get; set; }
+        public List<FeniceHole> HoleList { get; set; }
 
         public AlsavanProfile Profile { get; set; }
 
-        public AlsavanMark Mark { get; set; }
+        public FeniceMark Mark { get; set; }
 
         public List<AlsavanScribeData> ScribeData { get; set; }
 
@@ -36,9 +36,9 @@ namespace ObteVel.EntityClasses
         private void Initialise()
         {
             Header = new PieceHeader();
-            HoleList = new List<AlsavanHole>();
+            HoleList = new List<FeniceHole>();
             Material = new Material();
-            Mark = new AlsavanMark();
+            Mark = new FeniceMark();
             Macros = new List<AlsavanMacro>();
             Profile = new AlsavanProfile();
             ScribeData = new List<AlsavanScribeData>();

@@ -10,7 +10,7 @@ namespace ObteVel.EntityClasses
     {
         private const double TOLD3 = .001; 
         public string Tool { get; set; }
-        public FeniceFace Face { get; set; }
+        public AlsavanFace Face { get; set; }
         public double Diameter { get; set; }
         public double X { get; set; }
         public double Y { get; set; }

@@ -19,7 +19,7 @@ namespace ObteVel.Helper
         /// The description to find
         /// </param>
         /// <returns>the enum value matching the description, falling back to the value name</returns>
-        public static T GetValueFromDescription<T>(string description)
+        public static T GetValueFromDescription<T>(this string description)
         {
             Type type = typeof(T);
             if (!type.IsEnum)

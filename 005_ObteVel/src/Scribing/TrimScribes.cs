@@ -1,8 +1,6 @@
 using System.Collections.Generic;
 using System.Linq;
 using AC.DSTV;
-using AC.DSTV.Helper;
-using AC.DSTV.LineTravel;
 using ObteVel.CoordinateSystem;
 using ObteVel.Interfaces;
 
@@ -50,7 +48,7 @@ namespace ObteVel.Scribing
 			// the input.
 			foreach (var contour in originalScribeContours)
 			{
-				IFeniceCoordinateSystem coordinateSystem = FactoryShapeChoice.GetShapeObject(header);
+				IAlsavanCoordinateSystem coordinateSystem = FactoryShapeChoice.GetShapeObject(header);
 				double TRIMATTHIS; 
 				if (coordinateAxis == TrimDstvScribeContour.CoordinateAxis.XAxis)
 				{
@@ -77,7 +75,7 @@ namespace ObteVel.Scribing
 			List<DstvScribeContour> trimmedContours = new List<DstvScribeContour>();
 			foreach (var contour in originalScribeContours)
 			{
-				IFeniceCoordinateSystem coordinateSystem = FactoryShapeChoice.GetShapeObject(header);
+				IAlsavanCoordinateSystem coordinateSystem = FactoryShapeChoice.GetShapeObject(header);
 				double TRIMATTHIS;
 				if (coordinateAxis == TrimDstvScribeContour.CoordinateAxis.XAxis)
 				{
