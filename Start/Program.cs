@@ -18,6 +18,7 @@ namespace Start
         static readonly Dictionary<string, Command> Commands = new Dictionary<string, Command>
         {
             { "holes", new Command("PIECE.nc1", HolesCommand.Run) },
+            { "mis", new Command("CLASS METHOD [ARG...]", MisCommand.Run) },
         };
 
         public static int Main(string[] args)
