@@ -19,6 +19,7 @@ namespace Start
         {
             { "holes", new Command("PIECE.nc1", HolesCommand.Run) },
             { "fenice", new Command("PIECE.nc1 MACHINE.par OUT.fnc [CONTRACT] [MARK]", FeniceCommand.Run) },
+            { "mis", new Command("CLASS METHOD [ARG...]", MisCommand.Run) },
         };
 
         public static int Main(string[] args)
