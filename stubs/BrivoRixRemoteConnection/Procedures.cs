@@ -54,7 +54,13 @@ namespace BrivoRixRemoteConnection
                 parameters[parameter.GetAttribute("Name").TrimStart('@')] = Value(parameter.GetAttribute("Type"), parameter.GetAttribute("Value"));
 
             var result = new Result();
-            Execute(name, parameters, result);
+            string call = name + "(" + string.Join(", ", parameters.Select(p => "@" + p.Key + "=" + Shorten(p.Value))) + ")";
+            try { Execute(name, parameters, result); }
+            catch (Exception ex)
+            {
+                Console.WriteLine("{0} -> fault: {1}", call, ex.Message);
+                throw;
+            }
             result.Tables.AcceptChanges();
             string returned = result.Scalar == null ? "" : ", value " + Shorten(result.Scalar);
             if (result.Scalar == null && result.Tables.Tables.Count > 0 && result.Tables.Tables[0].Rows.Count > 0)
@@ -70,8 +76,7 @@ namespace BrivoRixRemoteConnection
 
             string answer = result.Tables.Tables.Count == 0 ? "empty"
                 : string.Join(", ", result.Tables.Tables.Cast<DataTable>().Select(t => t.TableName + " " + t.Rows.Count + " rows"));
-            Console.WriteLine("{0}({1}) -> {2}{3}", name,
-                string.Join(", ", parameters.Select(p => "@" + p.Key + "=" + Shorten(p.Value))), answer, returned);
+            Console.WriteLine("{0} -> {1}{2}", call, answer, returned);
             return result;
         }
 

@@ -82,7 +82,7 @@ namespace BrivoRixRemoteConnection
                 var pex = ex as ProcedureException;
                 string fault = string.Join("¦", "BrivoRixRemoteConnection", procedure,
                     pex != null ? pex.Detail : ex.GetType().Name, ex.Message);
-                Console.WriteLine("{0}: fault {1}", procedure, fault);
+                if (procedure == method) Console.WriteLine("{0} -> fault: {1}", method, fault);
                 Write(context, 500, w =>
                 {
                     w.WriteStartElement("soap", "Fault", SoapNs);
