@@ -65,7 +65,7 @@ namespace BrivoRixRemoteConnection
                         if (method.EndsWith("DataSet"))
                             Respond(context, method, w => new XmlSerializer(typeof(DataSet), new XmlRootAttribute(method + "Result") { Namespace = Tempuri }).Serialize(w, result.Tables));
                         else if (method.EndsWith("Scalar"))
-                            Respond(context, method, w => new XmlSerializer(typeof(object), new XmlRootAttribute(method + "Result") { Namespace = Tempuri }).Serialize(w, result.Scalar));
+                            Respond(context, method, w => { if (result.Scalar != null) new XmlSerializer(typeof(object), new XmlRootAttribute(method + "Result") { Namespace = Tempuri }).Serialize(w, result.Scalar); });   // no value: no element
                         else
                             Respond(context, method, w => w.WriteElementString(method + "Result", Tempuri, result.Xml));
                         break;
