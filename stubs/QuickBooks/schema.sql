@@ -1,5 +1,5 @@
 -- Stand-in company file for SystemSettings/QuickBooksInterface.vb: the lists it looks up and the
--- tables it inserts into, with the columns it names. setup.sh runs this through the ODBC driver.
+-- tables it inserts into, with the columns it names. setup.sh runs it through the ODBC driver with isql: one statement a line, no blank line.
 CREATE TABLE Customer (ListID TEXT PRIMARY KEY, Name TEXT, ParentRefListID TEXT);
 CREATE TABLE Item (ListID TEXT PRIMARY KEY, FullName TEXT);
 CREATE TABLE TaxCode (ListID TEXT PRIMARY KEY, Name TEXT);
