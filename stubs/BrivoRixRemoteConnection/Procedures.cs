@@ -390,7 +390,7 @@ namespace BrivoRixRemoteConnection
 
         static string Shorten(object value)
         {
-            string text = value is byte[] ? "<" + ((byte[])value).Length + " bytes>" : Text(value);
+            string text = value is byte[] ? "<" + ((byte[])value).Length + " bytes>" : Regex.Replace(Text(value), @"\s+", " ");
             return text.Length > 80 ? text.Substring(0, 77) + "..." : text;
         }
 

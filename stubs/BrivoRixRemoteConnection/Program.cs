@@ -109,10 +109,10 @@ namespace BrivoRixRemoteConnection
             foreach (string name in new[] { "name", "company", "reason", "clientVersion", "serverVersion", "comments", "systemModule", "systemObject", "fileName" })
                 text.AppendLine(name + ": " + Child(call, name));
             File.WriteAllText(Path.Combine(feedbackFolder, number + ".txt"), text.ToString());
-            string attachment = Child(call, "attachmentBase64");
-            if (attachment != "")
-                File.WriteAllBytes(Path.Combine(feedbackFolder, number + "-" + Path.GetFileName(Child(call, "fileName"))), Convert.FromBase64String(attachment));
-            Console.WriteLine("SendFeedback({0}, {1}) -> stored {2}.txt, attachment {3} bytes", Child(call, "name"), Child(call, "company"), number, attachment.Length * 3 / 4);
+            byte[] attachment = Convert.FromBase64String(Child(call, "attachmentBase64"));
+            if (attachment.Length > 0)
+                File.WriteAllBytes(Path.Combine(feedbackFolder, number + "-" + Path.GetFileName(Child(call, "fileName"))), attachment);
+            Console.WriteLine("SendFeedback({0}, {1}) -> stored {2}.txt, attachment {3} bytes", Child(call, "name"), Child(call, "company"), number, attachment.Length);
         }
 
         static void Respond(HttpListenerContext context, string method, Action<XmlWriter> result)
