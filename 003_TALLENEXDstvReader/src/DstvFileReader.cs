@@ -125,7 +125,6 @@ namespace TALLENEX.DstvReader
                 case "M": return Shape.DSTV_RHS;
                 case "RO": return Shape.DSTV_TUBE;
                 case "C": return Shape.DSTV_UL;
-                case "T": return Shape.DSTV_FASL;
                 default: return Shape.DSTV_OTHER;
             }
         }

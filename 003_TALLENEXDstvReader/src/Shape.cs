@@ -40,7 +40,6 @@ namespace AC.DSTV.DstvUtility
         /// <summary>Code C.</summary>
         DSTV_UL,
 
-        /// <summary>Code T.</summary>
         DSTV_FASL,
 
         Beam,
