@@ -18,6 +18,7 @@ namespace Start
         static readonly Dictionary<string, Command> Commands = new Dictionary<string, Command>
         {
             { "holes", new Command("PIECE.nc1", HolesCommand.Run) },
+            { "cope", new Command("list | PATTERNID SIDE [NAME=VALUE...] | read FILE", CopeCommand.Run) },
         };
 
         public static int Main(string[] args)

@@ -207,12 +207,12 @@ namespace TALLENEX.Applications.Cam
             get
             {
                 List<string> commentLineStrings = new List<string>();
-                commentLineStrings.Add(ms_BeginToken + "***************************************************");
+                commentLineStrings.Add(ms_CommentMarker + ms_BeginToken + "***************************************************");
                 foreach (CopeCommentLine c in mParsedCommentLines)
                 {
-                    commentLineStrings.Add(c.ToCommentString());
+                    commentLineStrings.Add(ms_CommentMarker + c.ToCommentString());   // the reading constructor strips the marker
                 }
-                commentLineStrings.Add(ms_EndToken + "****************************************************");
+                commentLineStrings.Add(ms_CommentMarker + ms_EndToken + "****************************************************");
                 return commentLineStrings;
             }
         }
@@ -229,5 +229,7 @@ namespace TALLENEX.Applications.Cam
         //
         private static string ms_BeginToken = @"BRIVORIX_BEGIN_CUTS"; 
         private static string ms_EndToken = @"BRIVORIX_END_CUTS";
+        // The three characters CopeCommentLine removes before parsing (a DSTV comment line).
+        private static string ms_CommentMarker = @"** ";
     }
 }

@@ -1,11 +1,7 @@
 using System;
 using System.Collections.Generic;
 
-using TALLENEX.Applications.StruCad;
 using TALLENEX.Shared.Geometry;
-using TALLENEX.Graphics;
-using TALLENEX.Shared.Types;
-using TALLENEX.Shared.Utilities.Logging;
 
 
 namespace TALLENEX.Applications.Cam

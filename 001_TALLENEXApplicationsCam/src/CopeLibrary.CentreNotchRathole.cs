@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 
-using TALLENEX.Shared.Imports;
 using TALLENEX.Shared.Utility;
 
 namespace TALLENEX.Applications.Cam

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-using TALLENEX.Shared.Imports;
 using TALLENEX.Shared.Utility;
 
 namespace TALLENEX.Applications.Cam

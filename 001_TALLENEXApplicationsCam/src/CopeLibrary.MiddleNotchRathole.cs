@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 
-using TALLENEX.Shared.Imports;
 using TALLENEX.Shared.Utility;
 
 namespace TALLENEX.Applications.Cam

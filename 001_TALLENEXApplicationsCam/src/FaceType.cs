@@ -8,6 +8,7 @@ namespace TALLENEX.Applications.Cam
 		WebFront,
 		WebRear,
 		TopFlange,
-		BotFlange
+		BotFlange,
+		Unknown
 	}
 }

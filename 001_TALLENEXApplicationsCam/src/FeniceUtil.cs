@@ -4,13 +4,6 @@ namespace TALLENEX.Applications.Cam
 	using TALLENEX.Shared.Utility ;
 	using TALLENEX.Applications.Cam.Controls ;
 
-	using Fenice.Parameters;
-	using Fenice.Executables;
-	using Fenice.Primitives;
-	using SE = Fenice.StructureElements;
-	using Fenice.StructureElements;
-	using WEBF = Fenice.ProductParts.WebParts;
-	using FLANGEF = Fenice.ProductParts.FlangesParts;
 	
 	
 
