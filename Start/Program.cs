@@ -18,6 +18,8 @@ namespace Start
         static readonly Dictionary<string, Command> Commands = new Dictionary<string, Command>
         {
             { "holes", new Command("PIECE.nc1", HolesCommand.Run) },
+            { "fenice", new Command("PIECE.nc1 MACHINE.par OUT.fnc [CONTRACT] [MARK]", FeniceCommand.Run) },
+            { "mis", new Command("CLASS METHOD [ARG...]", MisCommand.Run) },
             { "cope", new Command("list | PATTERNID SIDE [NAME=VALUE...] | read FILE", CopeCommand.Run) },
         };
 

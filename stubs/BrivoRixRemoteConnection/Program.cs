@@ -65,7 +65,7 @@ namespace BrivoRixRemoteConnection
                         if (method.EndsWith("DataSet"))
                             Respond(context, method, w => new XmlSerializer(typeof(DataSet), new XmlRootAttribute(method + "Result") { Namespace = Tempuri }).Serialize(w, result.Tables));
                         else if (method.EndsWith("Scalar"))
-                            Respond(context, method, w => new XmlSerializer(typeof(object), new XmlRootAttribute(method + "Result") { Namespace = Tempuri }).Serialize(w, result.Scalar));
+                            Respond(context, method, w => { if (result.Scalar != null) new XmlSerializer(typeof(object), new XmlRootAttribute(method + "Result") { Namespace = Tempuri }).Serialize(w, result.Scalar); });   // no value: no element
                         else
                             Respond(context, method, w => w.WriteElementString(method + "Result", Tempuri, result.Xml));
                         break;
@@ -82,7 +82,7 @@ namespace BrivoRixRemoteConnection
                 var pex = ex as ProcedureException;
                 string fault = string.Join("¦", "BrivoRixRemoteConnection", procedure,
                     pex != null ? pex.Detail : ex.GetType().Name, ex.Message);
-                Console.WriteLine("{0}: fault {1}", procedure, fault);
+                if (procedure == method) Console.WriteLine("{0} -> fault: {1}", method, fault);
                 Write(context, 500, w =>
                 {
                     w.WriteStartElement("soap", "Fault", SoapNs);
@@ -109,10 +109,10 @@ namespace BrivoRixRemoteConnection
             foreach (string name in new[] { "name", "company", "reason", "clientVersion", "serverVersion", "comments", "systemModule", "systemObject", "fileName" })
                 text.AppendLine(name + ": " + Child(call, name));
             File.WriteAllText(Path.Combine(feedbackFolder, number + ".txt"), text.ToString());
-            string attachment = Child(call, "attachmentBase64");
-            if (attachment != "")
-                File.WriteAllBytes(Path.Combine(feedbackFolder, number + "-" + Path.GetFileName(Child(call, "fileName"))), Convert.FromBase64String(attachment));
-            Console.WriteLine("SendFeedback({0}, {1}) -> stored {2}.txt, attachment {3} bytes", Child(call, "name"), Child(call, "company"), number, attachment.Length * 3 / 4);
+            byte[] attachment = Convert.FromBase64String(Child(call, "attachmentBase64"));
+            if (attachment.Length > 0)
+                File.WriteAllBytes(Path.Combine(feedbackFolder, number + "-" + Path.GetFileName(Child(call, "fileName"))), attachment);
+            Console.WriteLine("SendFeedback({0}, {1}) -> stored {2}.txt, attachment {3} bytes", Child(call, "name"), Child(call, "company"), number, attachment.Length);
         }
 
         static void Respond(HttpListenerContext context, string method, Action<XmlWriter> result)
