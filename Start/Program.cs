@@ -20,6 +20,7 @@ namespace Start
             { "holes", new Command("PIECE.nc1", HolesCommand.Run) },
             { "fenice", new Command("PIECE.nc1 MACHINE.par OUT.fnc [CONTRACT] [MARK]", FeniceCommand.Run) },
             { "mis", new Command("CLASS METHOD [ARG...]", MisCommand.Run) },
+            { "cope", new Command("list | PATTERNID SIDE [NAME=VALUE...] | read FILE", CopeCommand.Run) },
         };
 
         public static int Main(string[] args)
