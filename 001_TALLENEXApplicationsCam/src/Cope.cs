@@ -88,6 +88,16 @@ namespace TALLENEX.Applications.Cam
             return BuildEdges(face, side, null, out startIndex);
         }
 
+        /// <summary>The edges of one cope's profile on a face, without the rest of the outline.</summary>
+        public List<Geometry.Edge2D> ProfileEdges(CopeParameters copeParameters, FaceType face)
+        {
+            int startIndex;
+            ProfileParameters pp;
+            if (!copeParameters.Profiles.TryGetValue(face, out pp))
+                return new List<Geometry.Edge2D>();
+            return BuildEdges(face, copeParameters.CopeSide, copeParameters, out startIndex).GetRange(startIndex, pp.EdgeParameters.Count);
+        }
+
         // Builds the outline; startIndex is where the profile of 'find' begins in it.
         internal List<Geometry.Edge2D> BuildEdges(FaceType face, CopeSide side, CopeParameters find, out int startIndex)
         {

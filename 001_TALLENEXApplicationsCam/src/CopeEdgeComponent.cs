@@ -230,8 +230,7 @@ namespace TALLENEX.Applications.Cam
                 // mComponentType stays Unknown; getting or setting a value later then throws.
                 if (pos < edgeExpression.Length)
                 {
-                    // A character other than '.' after the digits is consumed, and then the
-                    // end-of-text check below fails.
+                    // A character other than '.' after the digits fails the expression.
                     if (edgeExpression[pos++] == '.') // skip the '.'
                     {
                         gotComponentType = false;  // We need to get a code 
@@ -250,6 +249,10 @@ namespace TALLENEX.Applications.Cam
                                 break;
                             }
                         }
+                    }
+                    else
+                    {
+                        gotComponentType = false;
                     }
                 }
                 

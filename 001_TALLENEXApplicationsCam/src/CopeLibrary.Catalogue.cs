@@ -400,25 +400,23 @@ namespace TALLENEX.Applications.Cam
 
         #region Delegate matches
         /// <summary>
-        /// True when on both faces args name (args[0], args[1]) one cut edge crosses both faces of the
-        /// inner plate (the web, in the middle of a flange). args[2] is the Side, read as an Int32 so a
-        /// boxed 0 and Side.Left are the same: Left looks at the cope's own end, Right at the other end.
+        /// True when on one of the faces args name (args[0], args[1]) an edge the cope cuts crosses both
+        /// faces of the inner plate there (the web, in the middle of a flange). args[2] is the Side the
+        /// cope is seen from, read as an Int32 so a boxed 0 and Side.Left are one; the plate faces run
+        /// along the piece, so a crossing is the same seen from either side.
         /// </summary>
         private bool DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate(CopeParameters copeParameters, List<ValueType> args)
         {
-            CopeSide side = copeParameters.CopeSide;
-            if ((Side)Convert.ToInt32(args[2]) == Side.Right)
-                side = (side == CopeSide.Left) ? CopeSide.Right : CopeSide.Left;
+            Side side = (Side)Convert.ToInt32(args[2]);
             double plate = copeParameters.Cope.Piece.OriginalPiece.Section.WebThickness;
             foreach (FaceType face in new[] { (FaceType)args[0], (FaceType)args[1] })
             {
-                var edges = copeParameters.Cope.EdgesForFace(face, side);
                 double middle = copeParameters.Cope.FaceHeight(face) / 2.0;
                 double low = middle - plate / 2.0, high = middle + plate / 2.0;
-                if (edges == null || !edges.Any(e => Math.Min(e.Start.Y, e.End.Y) <= low && Math.Max(e.Start.Y, e.End.Y) >= high))
-                    return false;
+                if (copeParameters.Cope.ProfileEdges(copeParameters, face).Any(e => Math.Min(e.Start.Y, e.End.Y) <= low && Math.Max(e.Start.Y, e.End.Y) >= high))
+                    return true;
             }
-            return true;
+            return false;
         }
 
         private bool DelegateMatch_Never(CopeParameters copeParameters, List<ValueType> args)
