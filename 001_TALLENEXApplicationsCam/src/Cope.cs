@@ -129,7 +129,7 @@ namespace TALLENEX.Applications.Cam
                     else if (pp.Span == CopeSpan.Bot)
                         start = new Vector2(xEnd, -sum.Y);
                     else
-                        start = current ?? new Vector2(xEnd, height);
+                        start = current ?? new Vector2(xEnd + (side == CopeSide.Right ? -1 : 1) * item.Item1.AxisDepth(), height);
                     current = Append(edges, current, start, item.Item1 == find, ref startIndex, pp);
                 }
                 Append(edges, current, new Vector2(xEnd, 0), false, ref startIndex, null);
@@ -232,6 +232,23 @@ namespace TALLENEX.Applications.Cam
             if (side == CopeSide && mProfiles.TryGetValue(face, out pp) && pp.Span == span)
                 return pp;
             return null;
+        }
+
+        // How far the cuts on the pattern's coping axis faces reach from the end: a full-span cut on
+        // another face is made there, so that face's material over the notch is removed.
+        internal double AxisDepth()
+        {
+            double depth = 0;
+            foreach (FaceType face in Pattern.CopingAxis.Where(mProfiles.ContainsKey))
+            {
+                Vector2 point = Vector2.Zero;
+                foreach (EdgeParameters edge in mProfiles[face].EdgeParameters)
+                {
+                    point = point + edge.Delta(point);
+                    depth = Math.Max(depth, Math.Abs(point.X));
+                }
+            }
+            return depth;
         }
 
         /// <summary>Places a mid cope: at value from the piece's start, or from its end.</summary>

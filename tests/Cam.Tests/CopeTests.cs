@@ -44,6 +44,8 @@ namespace Cam.Tests
             Assert.Equal(new Vector2(130, 300), after[0].Start);
             Assert.Equal(new Vector2(0, 235), after[2].End);
             Assert.Equal(new Vector2(130, 55), cope.EdgesForFace(FaceType.WebRear, CopeSide.Left)[1].End);
+            // the top flange over the notch is cut away
+            Assert.Equal(new Vector2(130, 150), cope.EdgesForFace(FaceType.TopFlange, CopeSide.Left)[0].Start);
 
             List<string> lines = new CopeCommentBlock(cope).CommentLineStrings;
             Assert.All(lines, l => Assert.StartsWith("** ", l));
