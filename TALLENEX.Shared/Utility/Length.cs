@@ -39,7 +39,7 @@ namespace TALLENEX.Shared.Utility
             string text = value as string;
             if (text == null)
                 return base.ConvertFrom(context, culture, value);
-            double number = double.Parse(text.Trim(), NumberStyles.Float, culture ?? CultureInfo.CurrentCulture);
+            double number = double.Parse(text.Trim().TrimEnd('"'), NumberStyles.Float, culture ?? CultureInfo.CurrentCulture);
             return new Length(InInches(context) ? number * MillimetresPerInch : number);
         }
 

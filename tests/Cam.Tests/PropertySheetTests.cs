@@ -47,6 +47,7 @@ namespace Cam.Tests
             Assert.Equal(24.5, (double)hole.Diameter);
             hole.Units = UnitsOfMeasurement.Inches;
             Assert.Equal("1\"", diameter.Converter.ConvertToString(new Context(hole), System.Globalization.CultureInfo.InvariantCulture, (Length)25.4));
+            Assert.Equal(50.8, (double)(Length)diameter.Converter.ConvertFrom(new Context(hole), System.Globalization.CultureInfo.InvariantCulture, "2\""), 6);
 
             Assert.Equal("Order", TypeDescriptor.GetProperties(typeof(DstvProperties))["OrderIdentification"].DisplayName);
             Assert.Equal("DSTV", TypeDescriptor.GetProperties(typeof(DstvProperties))["OrderIdentification"].Category);
