@@ -46,7 +46,5 @@ namespace TALLENEX.Shared.Utility
     public interface IUnitsProvider
     {
         UnitsOfMeasurement Units { get; }
-        int ImperialPrecision { get; }
-        InchDisplayStyle InchesDisplayStyle { get; }
     }
 }
