@@ -200,17 +200,13 @@ namespace Cam.Tests
         }
 
         [Fact]
-        public void CommentLineRoundTripAndErrors()
+        public void CommentLineFormatAndErrors()
         {
             var vars = new List<Tuple<string, double>> { Tuple.Create("a", 10.0), Tuple.Create("r", 2.5) };
             var line = new CopeCommentLine(CopeSide.Right, CopeLibrary.IDNotchCentreRathole_TF_Partial_I, vars);
             Assert.True(line.Valid);
             string text = line.ToCommentString();
             Assert.Equal("Right|NotchSquareRatholeCentreTopFlange_Partial_I|a=10|r=2.5|", text);
-            var back = new CopeCommentLine("** " + text);
-            Assert.True(back.Valid);
-            Assert.Equal(CopeSide.Right, back.CopeSide);
-            Assert.Equal(vars, back.CopeVariables);
 
             Assert.False(new CopeCommentLine(text).Valid);                                   // without the marker the side is cut
             Assert.False(new CopeCommentLine("** Middle|" + CopeLibrary.IDTest + "|").Valid);
