@@ -1,6 +1,6 @@
 namespace FeniceWriter
 {
-    public interface IFeniceParameters : ObteVel.Interfaces.IAlsavanParameters
+    public interface IFeniceParameters
     {
         /// <summary>
         /// Controls whether holes that are centre-punch marks are written.
