@@ -93,8 +93,7 @@ namespace TALLENEX.DstvReader
             header.SteelQuality = Field(lines, 4);
             header.Quantity = (int)Number(Field(lines, 5));
             header.ProfileName = Field(lines, 6);
-            header.ProfileCode = Field(lines, 7);
-            header.Shape = ShapeOf(header.ProfileCode);
+            header.Shape = ShapeOf(Field(lines, 7));
             header.Length = Number(Field(lines, 8));
             header.ProfileHeight = Number(Field(lines, 9));
             header.FlangeWidth = Number(Field(lines, 10));
@@ -175,9 +174,7 @@ namespace TALLENEX.DstvReader
             int textStart = fields.Length > 5 ? 5 : fields.Length - 1;
             return new DstvStamp
                     {
-                        Face = FaceOf(fields[0]),
                         X = Number(fields[1]),
-                        Y = Number(fields[2]),
                         Text = string.Join(" ", fields, textStart, fields.Length - textStart)
                     };
         }

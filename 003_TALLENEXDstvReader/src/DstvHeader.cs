@@ -21,11 +21,6 @@ namespace AC.DSTV
 
         public string ProfileName { get; set; }
 
-        /// <summary>
-        /// The profile code as written (I, U, L, B, M, RO ...).
-        /// </summary>
-        public string ProfileCode { get; set; }
-
         public Shape Shape { get; set; }
 
         public double Length { get; set; }
