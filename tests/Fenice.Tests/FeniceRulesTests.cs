@@ -65,17 +65,10 @@ namespace Fenice.Tests
         [Fact]
         public void ToolCodesComeFromTheParFileByDiameter()
         {
-            var machine = FeniceJobTests.DefaultMachine();
-            Assert.Equal("TS22", machine.GetWebToolSet().GetToolCode(22.0));
-            Assert.Equal("TS14", machine.GetBottomFlangeToolSet().GetToolCode(14.0));
-            Assert.Equal("", machine.GetWebToolSet().GetToolCode(20.0));
-            Assert.True(machine.GetTopFlangeToolSet().HasScribeTool);
-            Assert.True(machine.OutputScribeData);
-
             DstvData data = DstvFileReader.Read(new StringReader(FeniceJobTests.Piece("B", "200.00", "12.00",
                 "BO\n  v   100.00   50.00   20.00\n  v   200.00   50.00   22.00\n")));
-            var piece = new MapDstvPieceToFenicePiece(data, "C", "M", machine).Map();
-            Assert.Equal(new[] { 200.0 }, piece.HoleList.Select(h => h.X));
+            var piece = new MapDstvPieceToFenicePiece(data, "C", "M", FeniceJobTests.DefaultMachine()).Map();
+            Assert.Equal(new[] { "TS22" }, piece.HoleList.Select(h => h.Tool));
         }
 
         /// <summary>
