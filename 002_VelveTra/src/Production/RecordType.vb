@@ -1,9 +1,10 @@
 Namespace Production
 ''' <summary>
-''' The kind of record a production work order template or batch is for, sent as @RecordTypeID.
+''' The kind of record a production work order template or batch is for, sent as @RecordTypeID: the work order
+''' type of its work orders.
 ''' </summary>
 Public Enum RecordType As Integer
-    Mark = 1
-    Item = 2
+    Mark = ProductionWorkOrder.WorkOrderType.ContractMark
+    Item = ProductionWorkOrder.WorkOrderType.ContractMarkItem
 End Enum
 End Namespace
