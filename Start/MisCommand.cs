@@ -1,5 +1,4 @@
 using System;
-using System.Collections.Generic;
 using System.Configuration;
 using System.Data;
 using System.Globalization;
@@ -167,8 +166,6 @@ namespace Start
             }
             if (type == typeof(object[]))
                 return text.Split(',').Select(Item).ToArray();
-            if (type == typeof(List<string>))
-                return text.Split(',').ToList();
             if (type == typeof(byte[]))
                 return File.ReadAllBytes(text);
             Type inner = Nullable.GetUnderlyingType(type);
