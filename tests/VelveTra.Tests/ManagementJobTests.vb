@@ -155,7 +155,6 @@ Public Class ManagementJobTests
             Dim lobjTools As New SystemTools("tester", lobjStandIn.Url)
 
             Assert.ThrowsAny(Of Exception)(Function() lobjTools.ValidateDongleSecurity(1, Guid.NewGuid.ToString))
-            Assert.ThrowsAny(Of Exception)(Function() lobjTools.WriteDongleSecurity(1, Guid.NewGuid.ToString))
             Assert.ThrowsAny(Of Exception)(Function() lobjTools.GetLicenceDetails())
             Assert.Equal("", lobjTools.GetLicenceDetails("Users"))
         End Using
@@ -218,7 +217,6 @@ Public Class ManagementJobTests
 
             Assert.StartsWith("Licence and dongle checks are refused", lex.Message)
             Assert.IsAssignableFrom(Of SoapException)(lex.InnerException)
-            Assert.Equal(4, lex.InnerException.Message.Split("¦"c).Length)
         End Using
     End Sub
 

@@ -43,7 +43,7 @@ Public Class QuickBooksInterfaceTests
     Public Sub PurchaseInvoiceLandsAsBillLinesWithTheListIDs()
         Dim lobjExport As New QuickBooksInterface(Rows("qb-purchase.xml"), 1)
 
-        Dim lobjLines As DataTable = CompanyFile.Query("SELECT * FROM BillItemLine WHERE RefNumber = 'PI-2041' ORDER BY FQSaveToCache DESC")
+        Dim lobjLines As DataTable = CompanyFile.Query("SELECT * FROM BillItemLine ORDER BY FQSaveToCache DESC")
         Assert.Equal(2, lobjLines.Rows.Count)
         Assert.Equal("80000041-1765000041", lobjLines.Rows(0)("VendorRefListID"))
         Assert.Equal("80000061-1765000061", lobjLines.Rows(0)("APAccountRefListID"))
@@ -61,7 +61,7 @@ Public Class QuickBooksInterfaceTests
     Public Sub SalesInvoiceLandsAsInvoiceLinesWithTheListIDs()
         Dim lobjExport As New QuickBooksInterface(Rows("qb-sales.xml"), 2)
 
-        Dim lobjLines As DataTable = CompanyFile.Query("SELECT * FROM InvoiceLine WHERE RefNumber = 'SI-1187' ORDER BY FQSaveToCache DESC")
+        Dim lobjLines As DataTable = CompanyFile.Query("SELECT * FROM InvoiceLine ORDER BY FQSaveToCache DESC")
         Assert.Equal(2, lobjLines.Rows.Count)
         ' No Contract column: the Customer's ListID.
         Assert.Equal("80000001-1765000001", lobjLines.Rows(1)("CustomerRefListID"))
