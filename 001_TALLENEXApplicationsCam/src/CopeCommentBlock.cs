@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using System.Xml.Linq;
 
@@ -69,10 +70,10 @@ namespace TALLENEX.Applications.Cam
                             string varName=opVarVal[0];
                             valid &= CopeLibrary.IsValidVarName(varName);  // Just make sure that the variable name is acceptable
                             double varValue;
-                            // Double.TryParse uses the current culture, and ToCommentString also
-                            // writes with the current culture, so a line only reads back on a
-                            // machine with the same decimal separator.
-                            valid &= (Double.TryParse(opVarVal[1], out varValue));
+                            // ToCommentString writes with the invariant culture; lines written earlier
+                            // with the current culture are still accepted when the invariant read fails.
+                            valid &= (Double.TryParse(opVarVal[1], NumberStyles.Float, CultureInfo.InvariantCulture, out varValue)
+                                      || Double.TryParse(opVarVal[1], NumberStyles.Float, CultureInfo.CurrentCulture, out varValue));
                             // Once any pair fails, valid stays false and later pairs are no longer
                             // added, so a partly parsed list is never kept.
                             if (valid)
@@ -112,9 +113,9 @@ namespace TALLENEX.Applications.Cam
              commentLine = commentLine + CopePatternID + "|" ;
              foreach (var copevar in CopeVariables)
              {
-                 // double.ToString() is culture-dependent and may round, so a value read back is
-                 // not guaranteed to be bit-identical.
-                 commentLine += copevar.Item1 + "=" + copevar.Item2.ToString() + "|";
+                 // Written with the invariant culture, so a value reads back on any machine;
+                 // double.ToString may round, so it is not guaranteed to be bit-identical.
+                 commentLine += copevar.Item1 + "=" + copevar.Item2.ToString(CultureInfo.InvariantCulture) + "|";
              }
              return commentLine;
         }
