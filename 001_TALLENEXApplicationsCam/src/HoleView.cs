@@ -167,7 +167,7 @@ namespace TALLENEX.Applications.Cam
                         // before any head diameter is derived from it below.
                         if (this.mDepth <= 0 || this.mDepth >= plateDepth)
                         {
-                            this.mDepth = plateDepth * 0.5;
+                            this.Depth = plateDepth * 0.5;
                         }
                     }
                 }
@@ -736,10 +736,12 @@ namespace TALLENEX.Applications.Cam
                 // extraX is 0, so extra is the origin and endPoint is (length, 0). The end-cap
                 // circles below sit on the two slot centres.
                 double extraX = 0;
-                points.Add(new Vector2(length, halfDiameter));
-                points.Add(new Vector2(0, halfDiameter));
-                points.Add(new Vector2(0, -(halfDiameter + extraX)));
-                points.Add(new Vector2(length, -(halfDiameter + extraX)));
+                // Square slots have square ends that reach one radius past each slot centre.
+                double endExtent = (HoleType == HoleType.SquareSlot) ? halfDiameter : 0;
+                points.Add(new Vector2(length + endExtent, halfDiameter));
+                points.Add(new Vector2(-endExtent, halfDiameter));
+                points.Add(new Vector2(-endExtent, -(halfDiameter + extraX)));
+                points.Add(new Vector2(length + endExtent, -(halfDiameter + extraX)));
 
                 extra = new Vector2(0, extraX * 0.5);
                 endPoint = new Vector2(length, extraX * 0.5);
@@ -829,7 +831,8 @@ namespace TALLENEX.Applications.Cam
                         // It is clamped to [0,1] so the nearest point lies on the segment between
                         // the two centres.
                         double ratioAlongBoundsVector = ((pv - fromV) % boundsVector);
-                        ratioAlongBoundsVector /= boundsVector.LengthSquared();
+                        double boundsLengthSquared = boundsVector.LengthSquared();
+                        ratioAlongBoundsVector = (boundsLengthSquared > 0) ? (ratioAlongBoundsVector / boundsLengthSquared) : 0;
                         if (ratioAlongBoundsVector < 0)
                         {
                             ratioAlongBoundsVector = 0;
