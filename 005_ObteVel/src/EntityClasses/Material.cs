@@ -17,9 +17,8 @@ namespace ObteVel.EntityClasses
             var sb = new StringBuilder("[MAT] ");
             foreach (var kvp in _TextParameters)
             {
-                // Pairs are written with no separator between them, so several text parameters run
-                // together.
-                sb.AppendFormat("{0}:{1}", kvp.Key, kvp.Value);
+                // Each pair is followed by a space, so several text parameters stay apart.
+                sb.AppendFormat("{0}:{1} ", kvp.Key, kvp.Value);
             }
             streamOutputFile.WriteLine(sb.ToString());
             streamOutputFile.WriteLine("");
