@@ -124,10 +124,10 @@ namespace ObteVel
         internal static double CalculationOfInitialSpacingBetweenTwoMacros(AlsavanMacro leftHandSideMacro, AlsavanMacro rightHandSideMacro, List<MacroDefinition> macroDefinitions)
         {
             var initialSpace = 0.0;
-            // GetMacroToolType reads MacroPreFix, so a null macro fails here before the null
-            // handling further down is reached.
-            var firstTool = GetMacroToolType(leftHandSideMacro, macroDefinitions);
-            var secondTool = GetMacroToolType(rightHandSideMacro, macroDefinitions);
+            // GetMacroToolType reads MacroPreFix, so a missing side takes the tool type of the
+            // side that is present.
+            var firstTool = GetMacroToolType(leftHandSideMacro ?? rightHandSideMacro, macroDefinitions);
+            var secondTool = GetMacroToolType(rightHandSideMacro ?? leftHandSideMacro, macroDefinitions);
             if (firstTool == NotchingTool.Triangular && secondTool == NotchingTool.Triangular)
             {
                 // If one of the side is null, set the initial space to the out side extreme macro coordinate
