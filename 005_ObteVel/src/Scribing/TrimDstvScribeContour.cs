@@ -111,12 +111,12 @@ namespace ObteVel.Scribing
                             interSectionCoordinateValue = prevPoint.X + (currentPoint.X - prevPoint.X) * isResult.IntersectionParameter;
                             interSectionPoint = new DstvScribePoint(contour.Face, interSectionCoordinateValue, trimScribeParams.CutValue);
                         }
-                        // For GreaterThan the wanted side is above the cut value. If the start is
-                        // below it, the segment runs from the crossing to the end; otherwise it
+                        // For GreaterThan the wanted side is above the cut value. If the end is
+                        // above it, the segment runs from the crossing to the end; otherwise it
                         // runs from the start to the crossing.
                         if (direction == Direction.GreaterThan)
                         {
-                            if (prevPointCoordinateAxisValue < trimScribeParams.CutValue) // out
+                            if (currentPointCoordinateAxisValue > trimScribeParams.CutValue) // out
                             {
                                 currentScribeContour.MarkPoint.Add(interSectionPoint);
                                 currentScribeContour.MarkPoint.Add(currentPoint);
@@ -129,7 +129,7 @@ namespace ObteVel.Scribing
                         }
                         else
                         {
-                            if (prevPointCoordinateAxisValue > trimScribeParams.CutValue) // out
+                            if (currentPointCoordinateAxisValue < trimScribeParams.CutValue) // out
                             {
                                 currentScribeContour.MarkPoint.Add(interSectionPoint);
                                 currentScribeContour.MarkPoint.Add(currentPoint);
