@@ -6,6 +6,7 @@ using ObteVel.Tools;
 
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 
 using System.Xml;
@@ -157,9 +158,9 @@ namespace ObteVel
 
                     if (toolElement != null)
                     {
-                        // double.Parse uses the current culture, so the decimal separator must
-                        // match the machine's locale.
-                        var rectangularToolWidth = double.Parse(toolElement.Value);
+                        // Read with the invariant culture, as the tool diameters are, so a
+                        // .par file gives the same value on any machine.
+                        var rectangularToolWidth = double.Parse(toolElement.Value, CultureInfo.InvariantCulture);
                         _RectangularToolWidth = rectangularToolWidth;
                     }
                 }
@@ -368,11 +369,11 @@ namespace ObteVel
                         }
                         else if (attr.Name == "Diameter")
                         {
-                            currentToolSet.ScribingTool.Diameter = double.Parse(attr.Value);
+                            currentToolSet.ScribingTool.Diameter = double.Parse(attr.Value, CultureInfo.InvariantCulture);
                         }
                         else if (attr.Name == "Depth")
                         {
-                            currentToolSet.ScribingTool.Depth = double.Parse(attr.Value);
+                            currentToolSet.ScribingTool.Depth = double.Parse(attr.Value, CultureInfo.InvariantCulture);
                         }
                     }
                 }
@@ -383,9 +384,8 @@ namespace ObteVel
         {
             foreach (XElement toolElement in sizes.Elements("Tool"))
             {
-                // The explicit double conversion of XAttribute uses invariant XML number format,
-                // unlike the culture-dependent double.Parse used elsewhere; a missing Diameter
-                // throws.
+                // The explicit double conversion of XAttribute uses invariant XML number format;
+                // a missing Diameter throws.
                 var diameter = (double)toolElement.Attribute("Diameter");
 
                 var toolCode = (string)toolElement.Attribute("Code");
