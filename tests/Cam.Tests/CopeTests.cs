@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
+using System.Threading;
 using TALLENEX.Applications.Cam;
 using TALLENEX.Shared.Geometry;
 using TALLENEX.Shared.StruCad;
@@ -61,6 +63,27 @@ namespace Cam.Tests
             Assert.Equal(55, copes[0].Variables["b"].Value, 6);
             Assert.Equal(90, copes[1].Variables["c"].Value, 6);
             Assert.Equal(after.Select(e => e.ToString()), restored.EdgesForFace(FaceType.WebFront, CopeSide.Left).Select(e => e.ToString()));
+        }
+
+        [Fact]
+        public void BlockWrittenUnderACommaCultureReadsBackUnderADotCulture()
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            try
+            {
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+                Cope cope = Beam();
+                Cut(CopeLibrary.IDNotchSquareRatholeWebFrontTop_I, CopeSide.Left, cope).Variables["b"].Value = 55.5;
+                var file = new List<string>(new CopeCommentBlock(cope).CommentLineStrings);
+
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+                List<CopeParameters> copes = Beam().AddCopes(new CopeCommentBlock(file));
+                Assert.Equal(55.5, copes[0].Variables["b"].Value, 6);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
         }
 
         [Fact]

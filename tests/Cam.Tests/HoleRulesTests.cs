@@ -35,6 +35,10 @@ namespace Cam.Tests
             Assert.Equal(3.55, hole.Depth, 6);
             Assert.Equal(22 + 2 * 3.55, hole.HeadDiameter, 6);
             Assert.Equal(90.0, hole.CounterSunkAngle, 6);
+            // A hole that already has a wider head keeps it; the angle follows the new depth.
+            HoleView headed = new HoleView(Piece(), FaceType.WebFront, HoleType.Regular, 22, new Vector2(100, 150), new Vector2(100, 150), 0, 30, false);
+            headed.HoleType = HoleType.CounterSunk;
+            Assert.Equal(HoleView.CalculateCountersunkAngleFromDepthAndHeadDiameter(3.55, 22, 30), headed.CounterSunkAngle, 6);
 
             // An entered angle gives the head; a new depth keeps the head and gives the angle.
             hole.CounterSunkAngle = 60;
