@@ -72,7 +72,6 @@ Namespace Suppliers
         End Function
         Public Function GetSupplierPOList(ByVal SupplierID As Integer) As DataSet
             'Get the pos for a particular supplier
-            'Regarding task 7071
 
             Dim objDB As New Database("p_obj_purchaseorder_getpobysupplier", ConnectString, True)
             objDB.Add("@username", UserName)
@@ -87,7 +86,6 @@ Namespace Suppliers
 
         Function PrefillReceipt(ByVal POId As Integer, Optional ByVal FacilityID As Integer = 0) As DataSet
             'Get the particular po for receipt prefill
-            'Regarding task 7071
 
             Dim objDB As New Database("p_obj_purchaseorder_receipt_prefill", ConnectString, True)
             objDB.Add("@username", UserName)

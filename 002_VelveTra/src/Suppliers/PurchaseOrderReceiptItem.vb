@@ -60,7 +60,6 @@ Namespace Suppliers
         End Function
         Function SearchReceiptitems(ByVal rows As Integer, ByVal supplierID As Integer, ByVal Ordername As String, ByVal OrderID As Integer, ByVal itemID As Integer, ByVal OrderDesc As String, ByVal Supplierref As String, ByVal fromdate As Date, ByVal todate As Date, ByVal orderitemname As String, ByVal OrderItemDesc As String, ByVal SectionType As Integer, ByVal SectionSize As String, Optional ByVal FacilityID As Integer = 0, Optional ByVal ReceiptDate As Object = Nothing) As DataSet
 
-            'Regarding the Task ID:-7072
             'Added the additional parameter FromDate and ReceiptDate
             'Added the Facility ID and Receipt date in the where condition
 
@@ -114,7 +113,6 @@ Namespace Suppliers
         ''' facility filter. A supplier of 0 returns Nothing.
         ''' </summary>
         Public Function SearchReceivabletitems(ByVal supplierID As Integer, Optional ByVal facilityID As Integer = 0) As DataSet
-            'Regarding the Task ID:-7071
             'Modified method for Split Qty Support
 
             'Code Begin

@@ -60,7 +60,6 @@ Namespace Suppliers
 
         Function GetForNesting(ByVal RollReferences As DataSet, Optional ByVal GetRollRef As Byte = 0) As DataSet
             'Get the rollrefereces for nesting in inhouseprocess
-            'Regarding the Task ID-9789
             'GetRollRef to get the table name
 
             'Code begin

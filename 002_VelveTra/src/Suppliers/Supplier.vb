@@ -40,7 +40,6 @@ Namespace Suppliers
 
         Public Function GetSuppliersList() As DataSet
             'Get all Supplier list Name in the Lookup
-            'Regarding the Task ID#8781
 
             Dim objDB As New Database("p_obj_lookup_search", ConnectString, True)
             objDB.Add("@username", UserName)
@@ -62,7 +61,6 @@ Namespace Suppliers
 
         Public Function UniqueEDIReference(ByVal SupplierID As Integer, ByVal strEDIReference As String) As Boolean
             'Added function to check unique EDI Reference for Supplier
-            'Regarding Task #4850:Unique EDI reference validation
 
             'Code begin
             Dim objDB As New Database("p_obj_supplier_unique_edireference", ConnectString, True)
@@ -89,7 +87,6 @@ Namespace Suppliers
         ''' </summary>
         Public Function UniqueRollRefEDIReference(ByVal SupplierID As Integer, ByVal strEDIReference As String) As Boolean
             'Added function to check unique EDI Reference against rollrefernce for Supplier
-            'Regarding Task #5648:While importing the address,if EDIreference is same it ll be updated if any other customer use the same address and does not have EDIreference
 
             'Code begin
             Dim objDB As New Database("p_obj_supplier_unique_rollrefedireference", ConnectString, True)
@@ -110,7 +107,6 @@ Namespace Suppliers
 
         Public Function UniquePOEDIReference(ByVal SupplierID As Integer, ByVal strEDIReference As String, ByVal bImport As Boolean) As Boolean
             'Added function to check unique EDI Reference for Supplier in Purchase order
-            'Regarding task2657:Imported Purchase Orders
 
             'Code begin
             Dim objDB As New Database("p_obj_supplier_unique_purchaseorderedireference", ConnectString, True)
@@ -135,7 +131,6 @@ Namespace Suppliers
         ''' </summary>
         Public Function GetByRollReferenceEDIEmail(ByVal strEmail As String) As DataSet
             'Added function to get the Supplier by Email
-            'Regarding Task #4850:Unique EDI reference validation
 
             'Code begin
             Dim objDB As New Database("p_obj_supplier_getbyrollreference_ediemail", ConnectString, True)
@@ -154,7 +149,6 @@ Namespace Suppliers
         ''' </summary>
         Public Function GetByPurchaseOrderEDIEmail(ByVal strEmail As String) As DataSet
             'Added function to get the Supplier by Email
-            'Regarding Task #4850:Unique EDI reference validation
 
             'Code begin
             Dim objDB As New Database("p_obj_supplier_getbypurchaseorder_ediemail", ConnectString, True)
@@ -173,7 +167,6 @@ Namespace Suppliers
         ''' </summary>
         Public Function GetByEDIReference(ByVal strEDIReference As String) As String
             'Added function to get the Supplier by EDI Reference
-            'Regarding Task #1232:Sales order due date
 
             'Code begin
             Dim objDB As New Database("p_obj_supplier_getbyedireference", ConnectString, True)
