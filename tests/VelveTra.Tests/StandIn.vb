@@ -64,13 +64,13 @@ Public Class StandIn
         [Stop]()
     End Sub
 
-    ''' <summary>A job input file under 002_VelveTra/jobs, found from the test's output folder upwards.</summary>
+    ''' <summary>A job input file under VelveTra/jobs, found from the test's output folder upwards.</summary>
     Public Shared Function JobFile(ByVal tstrName As String) As String
         Dim lstrFolder As String = AppDomain.CurrentDomain.BaseDirectory
         While Not File.Exists(Path.Combine(lstrFolder, "TALLENEX.slnx"))
             lstrFolder = Path.GetDirectoryName(lstrFolder.TrimEnd(Path.DirectorySeparatorChar))
         End While
-        Return Path.Combine(lstrFolder, "002_VelveTra", "jobs", tstrName)
+        Return Path.Combine(lstrFolder, "VelveTra", "jobs", tstrName)
     End Function
 
     Public Shared Function ReadDataSet(ByVal tstrName As String) As DataSet
