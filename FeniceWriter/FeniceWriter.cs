@@ -173,9 +173,9 @@ namespace FeniceWriter
 
         private void OutputScribeData(StreamWriter streamOutputFile, AlsavanPiece piece)
         {
-            foreach (AlsavanScribeData holeData in piece.ScribeData)
+            foreach (AlsavanScribeData scribeData in piece.ScribeData)
             {
-                holeData.Write(streamOutputFile, outputOptions.NumberOfDecimalPlaces);
+                scribeData.Write(streamOutputFile, outputOptions.NumberOfDecimalPlaces);
             }
 
         }
