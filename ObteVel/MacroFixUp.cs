@@ -296,23 +296,23 @@ namespace ObteVel
         /// <summary>
         /// Determines if the parameters are the same in the macro
         /// </summary>
-        /// <param name="extremeParametersOnFinalSideOfFirstPiece">The Macro where we need to inspect the extreme parameters</param>
+        /// <param name="extremeParameters">The Macro where we need to inspect the extreme parameters</param>
         /// <returns> 
         /// <remarks>
         ///  If all parameters are the same on each macro return true otherwise return false
         ///  </remarks>
         /// </returns>
-        private static bool AllParametersAreTheSame(List<double> extremeParametersOnFinalSideOfFirstPiece)
+        private static bool AllParametersAreTheSame(List<double> extremeParameters)
         {
             // The list must not be empty, because element 0 is read unconditionally. Callers
             // guarantee this with their Count > 0 check.
-            var extremeParamter = extremeParametersOnFinalSideOfFirstPiece[0];
+            var extremeParamter = extremeParameters[0];
             var allParametersAreTheSame = true;
-            for (int i = 1; i < extremeParametersOnFinalSideOfFirstPiece.Count; i++)
+            for (int i = 1; i < extremeParameters.Count; i++)
             {
                 // Every later value is compared with the first one, not with its neighbour. So {0,
                 // 0.0008, 0.0016} fails even though each step is within tolerance.
-                if (Math.Abs(extremeParamter - extremeParametersOnFinalSideOfFirstPiece[i]) > _TOLD3)
+                if (Math.Abs(extremeParamter - extremeParameters[i]) > _TOLD3)
                 {
                     allParametersAreTheSame = false;
                 }
@@ -350,16 +350,16 @@ namespace ObteVel
         /// <summary>
         /// Get all the extremes parameters for a given Macro
         /// </summary>
-        /// <param name="firstMacro">The input macro we want to know which initial extreme values we need</param>
+        /// <param name="macro">The input macro we want to know which initial extreme values we need</param>
         /// <param name="macroDefinitions">All all macros definition in format Enoc</param>
         /// <returns>
         /// <remarks>
         ///  Returns empty if no match is found
         /// </remarks></returns>
-        private static List<double> GetExtremeParameterValues(AlsavanMacro firstMacro, List<MacroDefinition> macroDefinitions)
+        private static List<double> GetExtremeParameterValues(AlsavanMacro macro, List<MacroDefinition> macroDefinitions)
         {
             var extremeValues = new List<double>();
-            string macroNameToLookFor = firstMacro.MacroPreFix;
+            string macroNameToLookFor = macro.MacroPreFix;
             var firstMacroDef =
                 macroDefinitions.SingleOrDefault(
                     s => s.MacroName.Equals(macroNameToLookFor));
@@ -370,7 +370,7 @@ namespace ObteVel
                 // not carry are skipped, so its count can be smaller than the definition's.
                 foreach (var macroParameter in firstMacroDef.KeyExtremetityParameters)
                 {
-                    if (firstMacro._NumericParameters.TryGetValue(macroParameter, out parameterValue))
+                    if (macro._NumericParameters.TryGetValue(macroParameter, out parameterValue))
                     {
                         extremeValues.Add(parameterValue);
                     }
@@ -383,17 +383,17 @@ namespace ObteVel
         /// Get the largest extreme parameter on macro
         /// </summary>
         /// <param name="macroDefinitions">All macros definitions in format Enoc</param>
-        /// <param name="firstMacro">The macro we want to inspect</param>
+        /// <param name="macro">The macro we want to inspect</param>
         /// <returns>
         /// <remarks>
         /// Return double.MinValue if no match is found
         /// </remarks></returns>
-        private static double GetLargestExtremeParameter(List<MacroDefinition> macroDefinitions, AlsavanMacro firstMacro)
+        private static double GetLargestExtremeParameter(List<MacroDefinition> macroDefinitions, AlsavanMacro macro)
         {
             // The starting value is double.MinValue, so callers compare the result against 0
             // instead of using it directly.
             double largestParameter = double.MinValue;
-            string macroNameToLookFor = firstMacro.MacroPreFix;
+            string macroNameToLookFor = macro.MacroPreFix;
             var firstMacroDef =
                 macroDefinitions.SingleOrDefault(
                     s => s.MacroName.Equals(macroNameToLookFor));
@@ -402,7 +402,7 @@ namespace ObteVel
                 double parameterValue;
                 foreach (var macroParameter in firstMacroDef.KeyExtremetityParameters)
                 {
-                    if (firstMacro._NumericParameters.TryGetValue(macroParameter, out parameterValue))
+                    if (macro._NumericParameters.TryGetValue(macroParameter, out parameterValue))
                     {
                         if (parameterValue > largestParameter)
                         {
@@ -563,16 +563,16 @@ namespace ObteVel
         /// <returns>The NotchingTool </returns>
         private static NotchingTool GetNotchingToolForMacro(List<MacroDefinition> macroDefinitions, AlsavanMacro macro)
         {
-            var input = NotchingTool.NotSet;
+            var notchingToolType = NotchingTool.NotSet;
             string macroNameToLookFor = macro.MacroPreFix;
 
             var def = macroDefinitions.SingleOrDefault(s => s.MacroName.Equals(macroNameToLookFor));
             if (def != null)
             {
-                input = def.Tool;
+                notchingToolType = def.Tool;
             }
 
-            return input;
+            return notchingToolType;
         }
 
         /// <summary>
