@@ -16,8 +16,7 @@ namespace ObteVel
         /// <param name="alsavanWebMitres"></param>
         internal static double CalculateOriginOffset(double profileHeight, Mitres alsavanWebMitres)
         {
-            var originOffset = CalculateFrontCut(profileHeight, alsavanWebMitres.Start);
-            return originOffset;
+            return CalculateFrontCut(profileHeight, alsavanWebMitres.Start);
         }
 
         /// <summary>

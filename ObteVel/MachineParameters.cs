@@ -16,26 +16,22 @@ namespace ObteVel
     {
         public ToolSet GetWebToolSet()
         {
-            ToolSet tools = new ToolSet(AlsavanFace.C);
-            return tools;
+            return new ToolSet(AlsavanFace.C);
         }
 
         public ToolSet GetTopFlangeToolSet()
         {
-            ToolSet tools = new ToolSet(AlsavanFace.A);
-            return tools;
+            return new ToolSet(AlsavanFace.A);
         }
 
         public ToolSet GetBottomFlangeToolSet()
         {
-            ToolSet tools = new ToolSet(AlsavanFace.B);
-            return tools;
+            return new ToolSet(AlsavanFace.B);
         }
 
         public ToolSet GetRearWebToolSet()
         {
-            ToolSet tools = new ToolSet(AlsavanFace.D);
-            return tools;
+            return new ToolSet(AlsavanFace.D);
         }
 
         public StationaryVice GetStationaryVicePosition()
@@ -63,8 +59,7 @@ namespace ObteVel
 
         public List<MacroDefinition> Macros()
         {
-            List<MacroDefinition> macroDefinitions = new List<MacroDefinition>();
-            return macroDefinitions;
+            return new List<MacroDefinition>();
         }
     }
 }

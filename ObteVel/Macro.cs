@@ -43,8 +43,7 @@ namespace ObteVel
 
         private string CreateMacroName()
         {
-            string name = MacroName + Utility.GetDescription(EndOfPiece) + GroupCode;
-            return name;
+            return MacroName + Utility.GetDescription(EndOfPiece) + GroupCode;
         }
 
 

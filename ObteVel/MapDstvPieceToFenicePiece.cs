@@ -306,8 +306,7 @@ namespace ObteVel
 
 						if (hole.Face == Face.RearWeb)
 						{
-							var holeLocation = (Location)hole;
-							holeLocation.Face = Face.Web;
+							hole.Face = Face.Web;
 							return;
 						}
 
@@ -323,8 +322,7 @@ namespace ObteVel
 					case DstvUtility.Shape.IBeam:
 						if(hole.Face == Face.Web)
 						{
-							var loc = (Location)hole; 
-							loc.Face = Face.RearWeb;
+							hole.Face = Face.RearWeb;
 							return;
 						}
 						if (hole.Face == Face.TopFlange)

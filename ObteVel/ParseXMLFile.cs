@@ -160,8 +160,7 @@ namespace ObteVel
                     {
                         // Read with the invariant culture, as the tool diameters are, so a
                         // .par file gives the same value on any machine.
-                        var rectangularToolWidth = double.Parse(toolElement.Value, CultureInfo.InvariantCulture);
-                        _RectangularToolWidth = rectangularToolWidth;
+                        _RectangularToolWidth = double.Parse(toolElement.Value, CultureInfo.InvariantCulture);
                     }
                 }
             }
@@ -262,9 +261,7 @@ namespace ObteVel
 
             foreach (XElement paramElement in parameters.Elements("Parameter"))
             {
-                var parameter = paramElement.Value;
-
-                extremeParameters.Add(parameter);
+                extremeParameters.Add(paramElement.Value);
 
             }
         }

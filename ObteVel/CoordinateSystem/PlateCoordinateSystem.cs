@@ -19,8 +19,7 @@ namespace ObteVel.CoordinateSystem
 		/// </summary>
 		public AxisDirection Direction(Face face)
 		{
-			var direction = AxisDirection.PositiveDirection;
-			return direction;
+			return AxisDirection.PositiveDirection;
 		}
 		public double ScribeBottomLimit(Face face, double toolDiameter, double edgeLimit)
 		{
@@ -36,9 +35,7 @@ namespace ObteVel.CoordinateSystem
 			double TRIMATTHIS = 0;
 			if (face == Face.Web)
 			{
-				var topY = header.ProfileHeight;
-				var trimMe = topY - edgeLimit;
-				return trimMe;
+				return header.ProfileHeight - edgeLimit;
 				
 			}
 			return TRIMATTHIS;

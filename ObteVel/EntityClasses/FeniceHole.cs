@@ -46,9 +46,7 @@ namespace ObteVel.EntityClasses
         /// </summary>
         public bool IsAPopmark()
         {
-            bool popmark =  Math.Abs(Diameter) < TOLD3;
-
-            return popmark;
+            return Math.Abs(Diameter) < TOLD3;
         }
     }
 }

@@ -53,8 +53,7 @@ namespace ObteVel.EntityClasses
         public string GetToolCode(double diameter)
         {
             // The hole diameter is mapped to a tool code through the tool dictionary.
-            var toolCode = tools.GetHoleCode(diameter);
-            return toolCode;
+            return tools.GetHoleCode(diameter);
         }
     }
 }
