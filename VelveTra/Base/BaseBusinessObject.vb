@@ -263,7 +263,7 @@ Public MustInherit Class BaseBusinessObject
         Dim recordcount As Integer
         Dim DuplicateCount As Integer
         Dim ErrorCount As Integer
-        Dim i As Integer, batchcount As Integer, faildrecordCount As Integer, batchErrorMsg As String, processBatchSize As Integer, ActiveDirectory As String
+        Dim i As Integer, batchcount As Integer, faildrecordCount As Integer, batchErrorMsg As String, parameterIndex As Integer, LogDirectory As String
         Dim strXMLErrors As String
         Dim strXMLDuplicates As String
         Dim strError As String
@@ -297,9 +297,9 @@ Public MustInherit Class BaseBusinessObject
         If Not System.IO.Directory.Exists(System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Lorvivia-CDBDF0B5-120E-4D59-9EFD-C681F469ABD3\DataportLog\") Then
             System.IO.Directory.CreateDirectory(System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Lorvivia-CDBDF0B5-120E-4D59-9EFD-C681F469ABD3\DataportLog\")
         End If
-        ActiveDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Lorvivia-CDBDF0B5-120E-4D59-9EFD-C681F469ABD3\DataportLog\"
-        strXMLErrors = ActiveDirectory & "Import_" & TableAlias1 & "_Errors.xml"
-        strXMLDuplicates = ActiveDirectory & "Import_" & TableAlias1 & "_Duplicates.xml"
+        LogDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Lorvivia-CDBDF0B5-120E-4D59-9EFD-C681F469ABD3\DataportLog\"
+        strXMLErrors = LogDirectory & "Import_" & TableAlias1 & "_Errors.xml"
+        strXMLDuplicates = LogDirectory & "Import_" & TableAlias1 & "_Duplicates.xml"
 
         strError = String.Empty
         strDuplicate = String.Empty
@@ -329,10 +329,10 @@ Public MustInherit Class BaseBusinessObject
                 If Not tarrParameters Is Nothing Then
                     ' Unlike Search, the extra parameters start at index 0: element 0 goes to @p1
                     ' and element 2 to @p3. They are sent again with every batch.
-                    For processBatchSize = 0 To tarrParameters.Length - 1
+                    For parameterIndex = 0 To tarrParameters.Length - 1
                         pParameterValue = Nothing
-                        pParameter = "@p" & processBatchSize + 1
-                        pParameterValue = tarrParameters(processBatchSize)
+                        pParameter = "@p" & parameterIndex + 1
+                        pParameterValue = tarrParameters(parameterIndex)
                         ' A DBNull element leaves its parameter out, while an empty string or
                         ' Nothing is sent as "*".
                         If Not IsDBNull(pParameterValue) Then
