@@ -150,9 +150,9 @@ namespace TALLENEX.Applications.Cam
                             vars.Add(new Tuple<string, double>(var.Name, var.Value));
                         }
 
-                        var y = new CopeCommentLine(curCopeSide, cp.Pattern.ID, vars);
-                        mValid &= y.Valid;
-                        mParsedCommentLines.Add(y);
+                        var commentLine = new CopeCommentLine(curCopeSide, cp.Pattern.ID, vars);
+                        mValid &= commentLine.Valid;
+                        mParsedCommentLines.Add(commentLine);
                     }
                 }
             }
@@ -188,9 +188,9 @@ namespace TALLENEX.Applications.Cam
                         {
                             break;
                         } 
-                        var x = new CopeCommentLine(curLine);
-                        mParsedCommentLines.Add(x);
-                        mValid &= x.Valid;
+                        var commentLine = new CopeCommentLine(curLine);
+                        mParsedCommentLines.Add(commentLine);
+                        mValid &= commentLine.Valid;
                     }
                 }
             }

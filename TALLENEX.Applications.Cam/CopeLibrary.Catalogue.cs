@@ -371,7 +371,7 @@ namespace TALLENEX.Applications.Cam
             AddPattern(mBuildCopePattern);
         }
 
-        private void AddPatrialDepthCentreNotch(NotchSquareCentreComponents components, NotchSquareComponents depthAxisComponents)
+        private void AddPartialDepthCentreNotch(NotchSquareCentreComponents components, NotchSquareComponents depthAxisComponents)
         {
             SetCentreDefaults(components);
             mBuildCopePattern.AddEdgeComponents(new string[] { depthAxisComponents.Width, depthAxisComponents.Height, depthAxisComponents.Radius });

@@ -98,7 +98,7 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeWRTopProfileCutThrough);
             // The depth components must match the web corner profiles above, here web front
             // bottom.
-            AddPatrialDepthCentreNotch(mNotchSquareCentreBFComponents, mDepthAxisNotchSquareWFBotComponents);
+            AddPartialDepthCentreNotch(mNotchSquareCentreBFComponents, mDepthAxisNotchSquareWFBotComponents);
             
 
 
@@ -110,7 +110,7 @@ namespace TALLENEX.Applications.Cam
             // depth components.
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeWFTopProfileCutThrough);
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeWRBotProfileCutThrough);
-            AddPatrialDepthCentreNotch(mNotchSquareCentreTFComponents, mDepthAxisNotchSquareWFTopComponents);
+            AddPartialDepthCentreNotch(mNotchSquareCentreTFComponents, mDepthAxisNotchSquareWFTopComponents);
 
 
             //  centre notch -  web front centre
