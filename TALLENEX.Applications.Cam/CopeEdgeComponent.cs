@@ -367,8 +367,7 @@ namespace TALLENEX.Applications.Cam
                         {
                             // Right-side x vectors are stored mirrored, so the caller always works
                             // in left-side orientation; GetComponentValue undoes this.
-                            double lineLenX = (mCopeSide == CopeSide.Right) ? -value : value;
-                            lineEdge.VectorX = lineLenX;
+                            lineEdge.VectorX = (mCopeSide == CopeSide.Right) ? -value : value;
                         }
                         if (mComponentType == Component.LineYVector)
                         {

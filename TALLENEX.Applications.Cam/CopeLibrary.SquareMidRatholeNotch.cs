@@ -198,15 +198,11 @@ namespace TALLENEX.Applications.Cam {
 			// The ReadOnly flag applies to this catch-all, which covers every profile and side
 			// with FaceType.Unknown.
 			mBuildCopePattern = new CopePattern(IDUnknownCut, CamViewerStrings.CopeNameUnknown, mProfilesAll, mSidesAll, FaceType.Unknown, CopePattern.Flags.ReadOnly);
-			CopeSpan bounds;
 			// Adds one full-span profile pattern per face, and one match delegate for each of
 			// those profile patterns.
 			foreach (var face in Cope.AllFaces) {
 
-				// Reset on every iteration, so each face gets its own full span.
-				bounds = CopeSpan.Full;
-
-				mBuildCopePattern.AddProfilePattern(new ProfilePattern(face, bounds, false, mEdgeLineVerticalDown));
+				mBuildCopePattern.AddProfilePattern(new ProfilePattern(face, CopeSpan.Full, false, mEdgeLineVerticalDown));
 
 				mBuildCopePattern.AddDelegateMatch(DelegateMatch_Never, null);
 			}

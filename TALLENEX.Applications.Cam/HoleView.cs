@@ -89,8 +89,7 @@ namespace TALLENEX.Applications.Cam
             double angleInDegrees = (angle * (180.0 / Math.PI));
             // The wall's angle from the hole axis, doubled to give the included angle. For
             // example, depth 5 and step 5 give atan2 = 45 degrees, so (90 - 45) * 2 = 90.
-            double countersunkAngleInDegrees = (90.0 - angleInDegrees) * 2.0;
-            return countersunkAngleInDegrees;
+            return (90.0 - angleInDegrees) * 2.0;
         }
         /// <summary>
         /// Calculate the required head diameter on a countersunk hole that would generate a hole
@@ -486,8 +485,7 @@ namespace TALLENEX.Applications.Cam
         {
             get
             {
-                Vector2 output = DisplayPosition(mPosition);
-                return output;
+                return DisplayPosition(mPosition);
             }
         }
         private double DisplayAngle(double slotAngle)
@@ -509,9 +507,7 @@ namespace TALLENEX.Applications.Cam
         {
             get 
             {
-                Vector2 slotEnd = SlotEndPosition;
-                Vector2 output = DisplayPosition(slotEnd);
-                return output;
+                return DisplayPosition(SlotEndPosition);
             }
         }
         private Vector2 DisplayPosition(Vector2 holePosition)
@@ -727,13 +723,13 @@ namespace TALLENEX.Applications.Cam
             List<Vector2> points = new List<Vector2>();
 
 
-            Vector2 extra = Vector2.Zero;
+            Vector2 startPoint = Vector2.Zero;
             Vector2 endPoint = Vector2.Zero;
 
             if (HoleType == HoleType.SquareSlot || HoleType == HoleType.Slot)
             {
                 double length = SlotLength;
-                // extraX is 0, so extra is the origin and endPoint is (length, 0). The end-cap
+                // extraX is 0, so startPoint is the origin and endPoint is (length, 0). The end-cap
                 // circles below sit on the two slot centres.
                 double extraX = 0;
                 // Square slots have square ends that reach one radius past each slot centre.
@@ -743,7 +739,7 @@ namespace TALLENEX.Applications.Cam
                 points.Add(new Vector2(-endExtent, -(halfDiameter + extraX)));
                 points.Add(new Vector2(length + endExtent, -(halfDiameter + extraX)));
 
-                extra = new Vector2(0, extraX * 0.5);
+                startPoint = new Vector2(0, extraX * 0.5);
                 endPoint = new Vector2(length, extraX * 0.5);
 
                 double angle = SlotAngleRadians;
@@ -753,7 +749,7 @@ namespace TALLENEX.Applications.Cam
                     points[i] = rotation * points[i];
                 }
 
-                extra = rotation * extra;
+                startPoint = rotation * startPoint;
                 endPoint = rotation * endPoint;
             }
             else
@@ -778,10 +774,10 @@ namespace TALLENEX.Applications.Cam
             // rounded caps. Square slots use only the four body corners.
             if (this.HoleType == HoleType.Slot)
             {
-                topLeft.X = Math.Min(topLeft.X, extra.X - halfDiameter);
-                bottomRight.X = Math.Max(bottomRight.X, extra.X + halfDiameter);
-                topLeft.Y = Math.Min(topLeft.Y, extra.Y - halfDiameter);
-                bottomRight.Y = Math.Max(bottomRight.Y, extra.Y + halfDiameter);
+                topLeft.X = Math.Min(topLeft.X, startPoint.X - halfDiameter);
+                bottomRight.X = Math.Max(bottomRight.X, startPoint.X + halfDiameter);
+                topLeft.Y = Math.Min(topLeft.Y, startPoint.Y - halfDiameter);
+                bottomRight.Y = Math.Max(bottomRight.Y, startPoint.Y + halfDiameter);
 
                 topLeft.X = Math.Min(topLeft.X, endPoint.X - halfDiameter);
                 bottomRight.X = Math.Max(bottomRight.X, endPoint.X + halfDiameter);
@@ -938,8 +934,7 @@ namespace TALLENEX.Applications.Cam
         {
             // Containment uses the axis-aligned bounds, so rotated square slots count as their
             // enclosing box.
-            RectangleF holeBounds = GetBoundingRectangle();
-            return rectangle.Contains(holeBounds);
+            return rectangle.Contains(GetBoundingRectangle());
         }
         /// <summary>Move the hole by the specified amount.</summary>
         public void MoveHole(PointF moveVector)
@@ -959,8 +954,7 @@ namespace TALLENEX.Applications.Cam
         {
             // MemberwiseClone copies fields shallowly, so any reference-type fields such as the
             // parent piece and group are shared with the original.
-            HoleView output = (HoleView)this.MemberwiseClone();
-            return output;
+            return (HoleView)this.MemberwiseClone();
         }
         #endregion
     }
