@@ -61,11 +61,11 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeBFTopProfileCutThrough);
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeTFBotProfileCutThrough);
             mBuildCopePattern.AddEdgeComponents(new string[] { mNotchSquareBFTopComponents.Width, mNotchSquareBFTopComponents.Height, mNotchSquareBFTopComponents.Radius });
-            // The extra match test takes its arguments in order: the two flange faces, then 0. The
+            // The extra match test takes its arguments in order: the two flange faces, then the side. The
             // list is untyped (ValueType), so a wrong order or wrong type is not caught at compile
             // time.
             mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate),
-                                                      new List<ValueType>() { FaceType.BotFlange, FaceType.TopFlange, 0 });
+                                                      new List<ValueType>() { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             // Uses 0.5 where the web-only and flange-only variants use 0. The same value appears
             // in every block that carries the delegate match.
             AddStandardSquareNotch(0.5, mNotchSquareBFTopComponents);
@@ -83,7 +83,7 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeTFTopProfileCutThrough);
             mBuildCopePattern.AddEdgeComponents(new string[] { mNotchSquareBFBotComponents.Width, mNotchSquareBFBotComponents.Height, mNotchSquareBFBotComponents.Radius });
             mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate),
-                                                      new List<ValueType>() { FaceType.BotFlange, FaceType.TopFlange, 0 });
+                                                      new List<ValueType>() { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             AddStandardSquareNotch(0.5, mNotchSquareBFBotComponents);  
             
             
@@ -101,7 +101,7 @@ namespace TALLENEX.Applications.Cam
             // AddPartialDepthSquareNotch receives the same two sets in the same order.
             mBuildCopePattern.AddEdgeComponents(new string[] { mDepthAxisNotchSquareWFTopComponents.Width, mDepthAxisNotchSquareWFTopComponents.Height, mDepthAxisNotchSquareWFTopComponents.Radius });
             mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate),
-                                                      new List<ValueType>() { FaceType.BotFlange, FaceType.TopFlange, 0 });
+                                                      new List<ValueType>() { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             AddPartialDepthSquareNotch(0.5, mNotchSquareBFTopComponents, mDepthAxisNotchSquareWFTopComponents);
             
                   
@@ -119,7 +119,7 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddEdgeComponents(new string[] { mNotchSquareBFBotComponents.Width, mNotchSquareBFBotComponents.Height, mNotchSquareBFBotComponents.Radius });
             mBuildCopePattern.AddEdgeComponents(new string[] { mDepthAxisNotchSquareWFTopComponents.Width, mDepthAxisNotchSquareWFTopComponents.Height, mDepthAxisNotchSquareWFTopComponents.Radius });
             mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate),
-                                                      new List<ValueType>() { FaceType.BotFlange, FaceType.TopFlange, 0 });
+                                                      new List<ValueType>() { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             // The depth components here are the web-front top set, identical to the top-corner
             // partial block.
             AddPartialDepthSquareNotch(0.5, mNotchSquareBFBotComponents, mDepthAxisNotchSquareWFTopComponents);

@@ -75,11 +75,11 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeBFTopProfileCutThrough);
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeTFBotProfileCutThrough);
             mBuildCopePattern.AddEdgeComponents(new string[] { mNotchSquareBFTopComponents.Width, mNotchSquareBFTopComponents.Height, mNotchSquareBFTopComponents.Radius });
-            // The list's type is ValueType, so the two FaceType values and the trailing 0 are
-            // boxed. The 0 stays an Int32, not a FaceType, so the delegate must read each slot
-            // with its own type. The order bottom flange, top flange, 0 is the same in every call
+            // The list's type is ValueType, so the two FaceType values and the trailing Side are
+            // boxed, and the delegate must read each slot with its own type. The order bottom
+            // flange, top flange, side is the same in every call
             // in this file.
-            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, 0 });
+            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             // Patterns that add the inner-plate delegate match pass 0.5 here, and all others pass
             // 0.0. Keep that pairing when adding a block.
             AddStandardSquareNotch(0.5, mNotchSquareBFTopComponents);
@@ -90,7 +90,7 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeBFBotProfileCutThrough);
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeTFTopProfileCutThrough);
             mBuildCopePattern.AddEdgeComponents(new string[] { mNotchSquareBFBotComponents.Width, mNotchSquareBFBotComponents.Height, mNotchSquareBFBotComponents.Radius });
-            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, 0 });
+            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             AddStandardSquareNotch(0.5, mNotchSquareBFBotComponents);
 
             // Partial-depth notches have a single flange as the coping axis. Unlike the full-depth
@@ -105,7 +105,7 @@ namespace TALLENEX.Applications.Cam
             // Radius order. The flange set comes first and the depth-axis web set second, and the
             // AddPartialDepthSquareNotch call below takes them in the same order.
             mBuildCopePattern.AddEdgeComponents(new string[] { mDepthAxisNotchSquareWFBotComponents.Width, mDepthAxisNotchSquareWFBotComponents.Height, mDepthAxisNotchSquareWFBotComponents.Radius });
-            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, 0 });
+            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             // Every Add* call for this pattern must come before this line. The next statement
             // assigns a new CopePattern to mBuildCopePattern, so anything added after it would
             // configure the next pattern instead.
@@ -117,7 +117,7 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeWRTopProfileCutThrough);
             mBuildCopePattern.AddEdgeComponents(new string[] { mNotchSquareBFBotComponents.Width, mNotchSquareBFBotComponents.Height, mNotchSquareBFBotComponents.Radius });
             mBuildCopePattern.AddEdgeComponents(new string[] { mDepthAxisNotchSquareWFBotComponents.Width, mDepthAxisNotchSquareWFBotComponents.Height, mDepthAxisNotchSquareWFBotComponents.Radius });
-            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, 0 });
+            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             AddPartialDepthSquareNotch(0.5, mNotchSquareBFBotComponents, mDepthAxisNotchSquareWFBotComponents);
 
             mBuildCopePattern = new CopePattern(IDNotchSquareRatholeTopFlangeTop_Partial_I, CamViewerStrings.CopeNameCornerNotchSquarePartialDepth, mProfilesI, mSidesLeftRight, FaceType.TopFlange, CopePattern.Flags.None);
@@ -126,7 +126,7 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeWRBotProfileCutThrough);
             mBuildCopePattern.AddEdgeComponents(new string[] { mNotchSquareTFTopComponents.Width, mNotchSquareTFTopComponents.Height, mNotchSquareTFTopComponents.Radius });
             mBuildCopePattern.AddEdgeComponents(new string[] { mDepthAxisNotchSquareWFTopComponents.Width, mDepthAxisNotchSquareWFTopComponents.Height, mDepthAxisNotchSquareWFTopComponents.Radius });
-            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, 0 });
+            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             AddPartialDepthSquareNotch(0.5, mNotchSquareTFTopComponents, mDepthAxisNotchSquareWFTopComponents);
 
             mBuildCopePattern = new CopePattern(IDNotchSquareRatholeTopFlangeBot_Partial_I, CamViewerStrings.CopeNameCornerNotchSquarePartialDepth, mProfilesI, mSidesLeftRight, FaceType.TopFlange, CopePattern.Flags.None);
@@ -135,7 +135,7 @@ namespace TALLENEX.Applications.Cam
             mBuildCopePattern.AddProfilePattern(mNotchSquareRatholeWRBotProfileCutThrough);
             mBuildCopePattern.AddEdgeComponents(new string[] { mNotchSquareTFBotComponents.Width, mNotchSquareTFBotComponents.Height, mNotchSquareTFBotComponents.Radius });
             mBuildCopePattern.AddEdgeComponents(new string[] { mDepthAxisNotchSquareWFTopComponents.Width, mDepthAxisNotchSquareWFTopComponents.Height, mDepthAxisNotchSquareWFTopComponents.Radius });
-            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, 0 });
+            mBuildCopePattern.AddDelegateMatch(new DelegateCopeMatch(DelegateMatch_EdgeIntersectsBothFacesOfAnyInnerPlate), new List<ValueType> { FaceType.BotFlange, FaceType.TopFlange, Side.Left });
             AddPartialDepthSquareNotch(0.5, mNotchSquareTFBotComponents, mDepthAxisNotchSquareWFTopComponents);
 
             mBuildCopePattern = new CopePattern(IDNotchSquareRatholeBotFlangeOnlyTop_I, CamViewerStrings.CopeNameCornerNotchSquare, mProfilesI, mSidesLeftRight, FaceType.BotFlange, CopePattern.Flags.None);
