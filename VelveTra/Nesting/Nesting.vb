@@ -72,16 +72,16 @@ Public Class Nesting
         ' Any workstation ID above zero takes this path. It always runs as UserName, ignores
         ' strRunAsUser, and skips the empty-procedure check below.
         If ProductionWorkStationID > 0 Then
-            Dim myhello As DataSet
-            myhello = Me.GetByWorkstationID(tintEntityID, ProductionWorkStationID, tblnCancelRecentlyUsed)
+            Dim objDataSet As DataSet
+            objDataSet = Me.GetByWorkstationID(tintEntityID, ProductionWorkStationID, tblnCancelRecentlyUsed)
             ' After an Update that had to add the workstation column, the values saved then
             ' replace those read back, so the caller sees what it just saved. Row 0 must exist.
             If workstationvalueset Then
-                myhello.Tables(0).Rows(0)("SawBladeThick") = workstationsawblade
-                myhello.Tables(0).Rows(0)("GripEndZone") = workstationendzone
-                myhello.Tables(0).Rows(0)("AngleFillerGap") = workstationAngleFillerGap
+                objDataSet.Tables(0).Rows(0)("SawBladeThick") = workstationsawblade
+                objDataSet.Tables(0).Rows(0)("GripEndZone") = workstationendzone
+                objDataSet.Tables(0).Rows(0)("AngleFillerGap") = workstationAngleFillerGap
             End If
-            Return myhello
+            Return objDataSet
         End If
         If StoredProcGetByID = "" Then
             Throw New Exception("This object does not support GetByID functionality")

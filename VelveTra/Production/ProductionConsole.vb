@@ -425,7 +425,7 @@ Public Class ProductionConsole
         Dim strColumn As String
         Dim ds As DataSet
 
-        Dim dtSelectedEmployee As DataSet
+        Dim dsSelectedEmployee As DataSet
 
 
         '--- Get WIP Items ---------------------------------------
@@ -434,9 +434,9 @@ Public Class ProductionConsole
         ds = ProcessesDataset.Copy()
 
         ' Clone copies the schema without rows, so only the selected employee is added below.
-        dtSelectedEmployee = EmployeeDataSet.Clone()
+        dsSelectedEmployee = EmployeeDataSet.Clone()
         If SelectedEmployeeID > 0 Then
-            dtSelectedEmployee.Tables(0).ImportRow(EmployeeDataSet.Tables(0).Select("LookupID=" & SelectedEmployeeID.ToString()).First())
+            dsSelectedEmployee.Tables(0).ImportRow(EmployeeDataSet.Tables(0).Select("LookupID=" & SelectedEmployeeID.ToString()).First())
         End If
 
         arlFinalExpectedColumns.Add("ProductionWorkOrderProcessQuantityID")
@@ -470,7 +470,7 @@ Public Class ProductionConsole
 
         db.Add("@username", UserName)
         db.Add("@xml", ds.GetXml)
-        db.Add("@Employees", dtSelectedEmployee.GetXml)
+        db.Add("@Employees", dsSelectedEmployee.GetXml)
 
         DsWIPItems = db.Execute(Database.ResultType.DataSet, False, True)
 

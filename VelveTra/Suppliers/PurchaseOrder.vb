@@ -45,13 +45,13 @@ Public Class PurchaseOrder
 #End Region
 
     Public Function GetContractOrders(ByVal pSupplierID As Integer, ByVal pContractID As Integer) As DataSet
-        Dim lstrDatabaseBO As New Support.Database("p_obj_purchaseorder_getcontractorders", Me.ConnectString, True)
+        Dim lobjDatabase As New Support.Database("p_obj_purchaseorder_getcontractorders", Me.ConnectString, True)
         Dim lobjDataset As DataSet
 
-        lstrDatabaseBO.Add("@UserName", Me.UserName)
-        lstrDatabaseBO.Add("@SupplierID", pSupplierID)
-        lstrDatabaseBO.Add("@ContractID", pContractID)
-        lobjDataset = lstrDatabaseBO.Execute(Support.Database.ResultType.DataSet, False, True)
+        lobjDatabase.Add("@UserName", Me.UserName)
+        lobjDatabase.Add("@SupplierID", pSupplierID)
+        lobjDatabase.Add("@ContractID", pContractID)
+        lobjDataset = lobjDatabase.Execute(Support.Database.ResultType.DataSet, False, True)
         ' The first result table is renamed. This throws if the procedure returns no tables.
         lobjDataset.Tables(0).TableName = "ContractOrders"
         Return lobjDataset
@@ -60,12 +60,12 @@ Public Class PurchaseOrder
     Public Function GetEMailDetails(ByVal intOrderId As Integer) As DataSet
         ' This procedure uses the Purchasing prefix, not the purchaseorder names used elsewhere in
         ' this class.
-        Dim lstrDatabaseBO As New Support.Database("p_obj_Purchasing_GetEMailDetails", Me.ConnectString, True)
+        Dim lobjDatabase As New Support.Database("p_obj_Purchasing_GetEMailDetails", Me.ConnectString, True)
         Dim lobjDataset As DataSet
 
-        lstrDatabaseBO.Add("@UserName", Me.UserName)
-        lstrDatabaseBO.Add("@PurchaseOrderID", intOrderId)
-        lobjDataset = lstrDatabaseBO.Execute(Support.Database.ResultType.DataSet, False, True)
+        lobjDatabase.Add("@UserName", Me.UserName)
+        lobjDatabase.Add("@PurchaseOrderID", intOrderId)
+        lobjDataset = lobjDatabase.Execute(Support.Database.ResultType.DataSet, False, True)
         ' The caller reads the details under "EMailDetails". This throws if no table comes back.
         lobjDataset.Tables(0).TableName = "EMailDetails"
         Return lobjDataset

@@ -798,14 +798,14 @@ Public Class Database
 	''' Each parameter becomes &lt;Parameter Name Type Value/&gt; under the root element. Values
 	''' travel as text, so the Type attribute tells the service how to convert them.
 	''' </summary>
-	Private Sub AddXmlParameter(ByVal tstrName As String, ByVal tstrValue As String, ByVal tsrtType As String)
+	Private Sub AddXmlParameter(ByVal tstrName As String, ByVal tstrValue As String, ByVal tstrType As String)
 		oElement = oXML.CreateElement("Parameter")
 		oAttribute = oXML.CreateAttribute("Name")
 		oAttribute.Value = tstrName
 		oElement.Attributes.Append(oAttribute)
 
 		oAttribute = oXML.CreateAttribute("Type")
-		oAttribute.Value = tsrtType
+		oAttribute.Value = tstrType
 		oElement.Attributes.Append(oAttribute)
 
 		oAttribute = oXML.CreateAttribute("Value")

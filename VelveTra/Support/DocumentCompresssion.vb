@@ -30,8 +30,8 @@ Namespace Support
                 Try
 
                     Dim dinfo As DirectorySecurity = Directory.GetAccessControl(AppPath)
-                    Dim denyAccess As New FileSystemAccessRule(Environment.UserDomainName + "\" + Environment.UserName, FileSystemRights.FullControl, AccessControlType.Allow)
-                    dinfo.AddAccessRule(denyAccess)
+                    Dim allowAccess As New FileSystemAccessRule(Environment.UserDomainName + "\" + Environment.UserName, FileSystemRights.FullControl, AccessControlType.Allow)
+                    dinfo.AddAccessRule(allowAccess)
 
                 Catch ex As Exception
 
@@ -145,8 +145,8 @@ Namespace Support
                 Try
 
                     Dim dinfo As DirectorySecurity = Directory.GetAccessControl(AppPath)
-                    Dim denyAccess As New FileSystemAccessRule(Environment.UserDomainName + "\" + Environment.UserName, FileSystemRights.FullControl, AccessControlType.Allow)
-                    dinfo.AddAccessRule(denyAccess)
+                    Dim allowAccess As New FileSystemAccessRule(Environment.UserDomainName + "\" + Environment.UserName, FileSystemRights.FullControl, AccessControlType.Allow)
+                    dinfo.AddAccessRule(allowAccess)
 
                 Catch ex As Exception
 

@@ -56,13 +56,13 @@ Namespace SystemSettings
             Try
                 Dim strSQLStatement As String = String.Empty
                 strSQLStatement = "SELECT ListID FROM Customer WHERE Name = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmCustomer As New OdbcParameter("@Customer", pCustomer)
-                cmThisGuy.Parameters.Add(pmCustomer)
+                cmLookup.Parameters.Add(pmCustomer)
 
                 ' Name is the customer's own name, so a job with the same name as a customer could
                 ' also match. Jobs go through GetJobListID instead.
-                Dim drCustomer As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drCustomer As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drCustomer.Read = False Then Throw New Exception("Invalid Customer - " & pCustomer)
                 strReturnValue = drCustomer.GetString(0)
@@ -81,11 +81,11 @@ Namespace SystemSettings
                 ' Unlike the other lookups this one matches FullName, so a sub-item has to be
                 ' given with its full parent path, not just its own name.
                 strSQLStatement = "SELECT ListID FROM Item WHERE FullName = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmLineItem As New OdbcParameter("@LineItem", pLineType)
-                cmThisGuy.Parameters.Add(pmLineItem)
+                cmLookup.Parameters.Add(pmLineItem)
 
-                Dim drLineItem As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drLineItem As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drLineItem.Read = False Then Throw New Exception("Invalid Line Item")
                 strReturnValue = drLineItem.GetString(0)
@@ -103,11 +103,11 @@ Namespace SystemSettings
             Try
                 Dim strSQLStatement As String = String.Empty
                 strSQLStatement = "SELECT ListID FROM TaxCode WHERE Name = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmTaxCode As New OdbcParameter("@TaxCode", pTaxCode)
-                cmThisGuy.Parameters.Add(pmTaxCode)
+                cmLookup.Parameters.Add(pmTaxCode)
 
-                Dim drTaxCode As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drTaxCode As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drTaxCode.Read = False Then Throw New Exception("Invalid Item Tax Code")
                 strReturnValue = drTaxCode.GetString(0)
@@ -124,11 +124,11 @@ Namespace SystemSettings
             Try
                 Dim strSQLStatement As String = String.Empty
                 strSQLStatement = "SELECT ListID FROM Terms WHERE Name = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmTerms As New OdbcParameter("@Terms", pTerms)
-                cmThisGuy.Parameters.Add(pmTerms)
+                cmLookup.Parameters.Add(pmTerms)
 
-                Dim drTerms As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drTerms As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drTerms.Read = False Then Throw New Exception("Invalid Terms")
                 strReturnValue = drTerms.GetString(0)
@@ -145,11 +145,11 @@ Namespace SystemSettings
             Try
                 Dim strSQLStatement As String = String.Empty
                 strSQLStatement = "SELECT ListID FROM Vendor WHERE Name = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmSupplier As New OdbcParameter("@Supplier", pSupplier)
-                cmThisGuy.Parameters.Add(pmSupplier)
+                cmLookup.Parameters.Add(pmSupplier)
 
-                Dim drSupplier As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drSupplier As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drSupplier.Read = False Then Throw New Exception("Invalid Supplier/Vendor - " & pSupplier)
                 strReturnValue = drSupplier.GetString(0)
@@ -169,11 +169,11 @@ Namespace SystemSettings
                 ' match the employee's Name in the company file character for character.
                 Dim strFullName As String = pFirstName & " " & pLastName
                 strSQLStatement = "SELECT ListID FROM Employee WHERE Name = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmEmployee As New OdbcParameter("@Employee", strFullName)
-                cmThisGuy.Parameters.Add(pmEmployee)
+                cmLookup.Parameters.Add(pmEmployee)
 
-                Dim drEmployee As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drEmployee As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drEmployee.Read = False Then Throw New Exception("Invalid Employee - " & pFirstName & " " & pLastName)
                 strReturnValue = drEmployee.GetString(0)
@@ -190,11 +190,11 @@ Namespace SystemSettings
             Try
                 Dim strSQLStatement As String = String.Empty
                 strSQLStatement = "SELECT ListID FROM Account WHERE Name = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmAccountCode As New OdbcParameter("@AccountCode", pAccountCode)
-                cmThisGuy.Parameters.Add(pmAccountCode)
+                cmLookup.Parameters.Add(pmAccountCode)
 
-                Dim drAccountCode As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drAccountCode As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drAccountCode.Read = False Then Throw New Exception("Invalid Account Code")
                 strReturnValue = drAccountCode.GetString(0)
@@ -212,11 +212,11 @@ Namespace SystemSettings
             Try
                 Dim strSQLStatement As String = String.Empty
                 strSQLStatement = "SELECT ListID FROM ItemService WHERE Name = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmItemService As New OdbcParameter("@ItemService", pServiceName)
-                cmThisGuy.Parameters.Add(pmItemService)
+                cmLookup.Parameters.Add(pmItemService)
 
-                Dim drItemService As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drItemService As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 Dim strServiceType As String = String.Empty
                 If drItemService.Read = False Then Throw New Exception("Invalid Service - " & pServiceName)
@@ -240,13 +240,13 @@ Namespace SystemSettings
                 Dim strCustomerListID As String = Me.GetCustomerListID(pCustomerName)
                 Dim strSQLStatement As String = String.Empty
                 strSQLStatement = "SELECT ListID FROM Customer WHERE Name = ? AND ParentRefListID = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmContract As New OdbcParameter("@Contract", pContractName)
                 Dim pmCustomer As New OdbcParameter("@Customer", strCustomerListID)
-                cmThisGuy.Parameters.Add(pmContract)
-                cmThisGuy.Parameters.Add(pmCustomer)
+                cmLookup.Parameters.Add(pmContract)
+                cmLookup.Parameters.Add(pmCustomer)
 
-                Dim drCustomer As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drCustomer As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drCustomer.Read = False Then Throw New Exception("Invalid Contract - " & pContractName)
                 strReturnValue = drCustomer.GetString(0)
@@ -264,11 +264,11 @@ Namespace SystemSettings
             Try
                 Dim strSQLStatement As String = String.Empty
                 strSQLStatement = "SELECT ListID FROM PayrollItemWage WHERE Name = ?"
-                Dim cmThisGuy As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
+                Dim cmLookup As OdbcCommand = New OdbcCommand(strSQLStatement, m_cnQuickBooks)
                 Dim pmPayrollItem As New OdbcParameter("@PayrollItem", pPayrollItem)
-                cmThisGuy.Parameters.Add(pmPayrollItem)
+                cmLookup.Parameters.Add(pmPayrollItem)
 
-                Dim drPayrollItem As OdbcDataReader = cmThisGuy.ExecuteReader
+                Dim drPayrollItem As OdbcDataReader = cmLookup.ExecuteReader
                 Dim strReturnValue As String = String.Empty
                 If drPayrollItem.Read = False Then Throw New Exception("Invalid Payroll Item")
                 strReturnValue = drPayrollItem.GetString(0)
@@ -323,15 +323,15 @@ Namespace SystemSettings
 
         Private Sub CreateDocument(ByVal pInterfaceTypeID As enuInterfaceType)
             Dim strSQLStatement As String = String.Empty
-            Dim cmThisGuy As New OdbcCommand
+            Dim cmAddTimesheet As New OdbcCommand
             ' 1-based row counter, used only to spot the last row (i = Rows.Count) for
             ' FQSaveToCache. Timesheets neither read it nor advance it.
             Dim i As Integer = 1
             Dim cmAddItem As New OdbcCommand
-            Dim cmBluh As New OdbcCommand
+            Dim cmAddInvoiceLine As New OdbcCommand
             Dim pmCustomer As OdbcParameter = Nothing
             Dim pmFQSaveToCache As OdbcParameter = Nothing
-            Dim pmETC As OdbcParameter = Nothing
+            Dim pmInvoiceLineDesc As OdbcParameter = Nothing
 
             Try
 
@@ -523,9 +523,9 @@ Namespace SystemSettings
                             Dim pmInvoiceLineItemRefListID As New OdbcParameter("@InvoiceLineItemRefListID", Me.GetLineItemListID(drSalesInvoice("LineType")))
                             Dim pmInvoiceLineTaxCodeRefListID As New OdbcParameter("@InvoiceLineTaxCodeRefListID", Me.GetItemTaxCodeListID(drSalesInvoice("TaxCode")))
                             If IsDBNull(drSalesInvoice("ItemName")) Then
-                                pmETC = New OdbcParameter("@InvoiceLineDesc", drSalesInvoice("ItemDescription"))
+                                pmInvoiceLineDesc = New OdbcParameter("@InvoiceLineDesc", drSalesInvoice("ItemDescription"))
                             Else
-                                pmETC = New OdbcParameter("@InvoiceLineDesc", drSalesInvoice("ItemName"))
+                                pmInvoiceLineDesc = New OdbcParameter("@InvoiceLineDesc", drSalesInvoice("ItemName"))
                             End If
 
                             Dim pmInvoiceLineQuantity As New OdbcParameter("@InvoiceLineQuantity", drSalesInvoice("Quantity"))
@@ -543,7 +543,7 @@ Namespace SystemSettings
                                 pmFQSaveToCache = New OdbcParameter("@FQSaveToCache", 1)
                             End If
 
-                            With cmBluh
+                            With cmAddInvoiceLine
                                 .Connection = m_cnQuickBooks
                                 .CommandText = strSQLStatement
                                 .Parameters.Clear()
@@ -553,14 +553,14 @@ Namespace SystemSettings
                                 ' placeholder and a parameter at the same position.
                                 .Parameters.AddRange(New OdbcParameter() {pmCustomer, pmARAccountRefListID, pmTxnDate, pmRefNumber, pmBillAddressAddr1, pmBillAddressAddr2, pmBillAddressAddr3, pmBillAddressAddr4, pmBillAddressPostalCode})
                                 .Parameters.AddRange(New OdbcParameter() {pmShipAddressAddr1, pmShipAddressAddr2, pmShipAddressAddr3, pmShipAddressAddr4, pmShipAddressPostalCode, pmPONumber, pmTermsRefListID, pmShipDate, pmMemo})
-                                .Parameters.AddRange(New OdbcParameter() {pmInvoiceLineItemRefListID, pmInvoiceLineTaxCodeRefListID, pmETC, pmInvoiceLineQuantity, pmInvoiceLineRate, pmInvoiceLineAmount, pmExchangeRate, pmFQSaveToCache})
+                                .Parameters.AddRange(New OdbcParameter() {pmInvoiceLineItemRefListID, pmInvoiceLineTaxCodeRefListID, pmInvoiceLineDesc, pmInvoiceLineQuantity, pmInvoiceLineRate, pmInvoiceLineAmount, pmExchangeRate, pmFQSaveToCache})
 
                                 .ExecuteNonQuery()
                             End With
 
                             i += 1
                         Next
-                        cmBluh = Nothing
+                        cmAddInvoiceLine = Nothing
                     Case enuInterfaceType.Timesheets
                         For Each drTimesheets As DataRow In m_dtDataToExport.Rows
                             ' Each time entry is its own transaction, so no FQSaveToCache column
@@ -582,7 +582,7 @@ Namespace SystemSettings
                             ' Every timesheet row is booked against the same wage item, "Hourly
                             ' Pay", which must exist in the company file.
                             Dim pmPayrollItem As New OdbcParameter("@PayrollItemWageRefListID", Me.GetPayrollItemListID("Hourly Pay"))
-                            With cmThisGuy
+                            With cmAddTimesheet
                                 .Connection = m_cnQuickBooks
                                 .CommandText = strSQLStatement
                                 .Parameters.Clear()
@@ -590,7 +590,7 @@ Namespace SystemSettings
                                 .ExecuteNonQuery()
                             End With
                         Next
-                        cmThisGuy = Nothing
+                        cmAddTimesheet = Nothing
                 End Select
 
 

@@ -170,7 +170,7 @@ Public Class SystemTools
         Dim ldteReturn As DataTable
         Dim ldviSourceView As DataView
         Dim ldteTableTo As DataTable
-        Dim ldrColumn As DataRow
+        Dim ldrFrom As DataRow
         Dim ldrTo As DataRow
 
         Dim lobjDatabase As Support.Database
@@ -192,11 +192,11 @@ Public Class SystemTools
         ' type the server returned.
         ldteTableTo.Columns.Add("name")
         'add details for each row
-        For Each ldrColumn In ldteReturn.Rows
+        For Each ldrFrom In ldteReturn.Rows
             'add new row
             ldrTo = ldteTableTo.NewRow
             'add data
-            ldrTo("name") = ldrColumn("name")
+            ldrTo("name") = ldrFrom("name")
             'add to table
             ldteTableTo.Rows.Add(ldrTo)
         Next
