@@ -69,7 +69,7 @@ Namespace SystemSettings
 			If Not pParams Is Nothing Then
 				' GetXml writes the DataSet and table names as XML elements, so those names must
 				' match what the procedure reads.
-				lobjDB.Add("@XML", pParams.GetXml.ToString)
+				lobjDB.Add("@XML", pParams.GetXml)
 			End If
 
 

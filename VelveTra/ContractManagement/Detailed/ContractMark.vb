@@ -86,8 +86,7 @@ Namespace ContractManagement.Detailed
             Dim objDatabase As New Database("p_obj_contract_detailedlisting_mark_get_parentmarks", ConnectString)
             objDatabase.Add("@username", UserName)
             objDatabase.Add("@id", tintEntityID)
-            Dim ds As DataSet = CType(objDatabase.Execute(Database.ResultType.DataSet), DataSet)
-            Return ds
+            Return CType(objDatabase.Execute(Database.ResultType.DataSet), DataSet)
 
         End Function
         ''' <summary>This is the function which will create a copy of a mark, ContractMarkPhase, Items, costs, everything related 
@@ -117,7 +116,7 @@ Namespace ContractManagement.Detailed
             Dim objDatabase As New Database("p_obj_contract_get_marks", ConnectString)
             objDatabase.Add("@username", UserName)
             objDatabase.Add("@id", pintContractID)
-            Dim DataSet As System.Data.DataSet = CType(objDatabase.Execute(), System.Data.DataSet)
+            Dim DataSet As System.Data.DataSet = objDatabase.Execute()
             DataSet.DataSetName = TableAlias1 & "Object"
             Return DataSet
 
@@ -162,7 +161,7 @@ Namespace ContractManagement.Detailed
             objDatabase.Add("@MarkName", strMarkName)
 
             'Get the data
-            Dim dsMark As DataSet = CType(objDatabase.Execute(), DataSet)
+            Dim dsMark As DataSet = objDatabase.Execute()
 
             'Name the tables
             dsMark.Tables(0).TableName = "Mark"
@@ -192,7 +191,7 @@ Namespace ContractManagement.Detailed
             objDatabase.Add("@MarkGUID", MarkGUID)
 
             'Get the data
-            Dim dsMark As DataSet = CType(objDatabase.Execute(), DataSet)
+            Dim dsMark As DataSet = objDatabase.Execute()
 
             'Name the tables
             dsMark.Tables(0).TableName = "Mark"
@@ -211,7 +210,6 @@ Namespace ContractManagement.Detailed
             Return dsMark
         End Function
         Public Function GetMarkStatusForTekla(ByVal ContractListingID As Integer, ByVal ListingType As Byte, ByVal Guid As Guid) As DataSet
-            Dim ds As DataSet = Nothing
             Dim objDatabase As Database = New Database("p_tekla_get_mark_status", ConnectString)
             objDatabase.Add("@ContractListingID", ContractListingID)
             ' Only 2 selects @MarkGUID; any other byte value is sent as @MarkItemGUID.
@@ -220,8 +218,7 @@ Namespace ContractManagement.Detailed
             Else
                 objDatabase.Add("@MarkItemGUID", Guid.ToString)
             End If
-            ds = DirectCast(objDatabase.Execute(), DataSet)
-            Return ds
+            Return objDatabase.Execute()
         End Function
 
         ''' <summary>
@@ -229,7 +226,6 @@ Namespace ContractManagement.Detailed
         ''' ContractListingID.
         ''' </summary>
         Public Function GetMarkStatusForTekla(ByVal Contract As String, ByVal ListingType As Byte, ByVal Guid As System.Guid) As DataSet
-            Dim ds As DataSet = Nothing
             Dim objDatabase As Database = New Database("p_tekla_get_mark_status", ConnectString)
             objDatabase.Add("@Contract", Contract)
             If ListingType = 2 Then
@@ -237,8 +233,7 @@ Namespace ContractManagement.Detailed
             Else
                 objDatabase.Add("@MarkItemGUID", Guid.ToString)
             End If
-            ds = DirectCast(objDatabase.Execute(), DataSet)
-            Return ds
+            Return objDatabase.Execute()
         End Function
         ''' <summary>
         ''' Every argument is sent as given, including zero IDs and empty notes. The scalar result

@@ -85,7 +85,7 @@ Namespace ContractManagement.Detailed
             Dim objDatabase As New Database("p_obj_contract_detailedlisting_markitem_check_exists", ConnectString)
             objDatabase.Add("@username", UserName)
             objDatabase.Add("@ContractItemID", pintContractItemID)
-            Return CType(objDatabase.Execute(), System.Data.DataSet)
+            Return objDatabase.Execute()
 
         End Function
         Public Function GetContractItems(ByVal pintContractListingID As Integer, ByVal pintItemTypeID As Int16) As DataSet
@@ -94,8 +94,7 @@ Namespace ContractManagement.Detailed
             objDatabase.Add("@username", UserName)
             objDatabase.Add("@id", pintContractListingID)
             objDatabase.Add("@ItemTypeID", pintItemTypeID)
-            Dim ds As DataSet = CType(objDatabase.Execute(), DataSet)
-            Return ds
+            Return objDatabase.Execute()
 
         End Function
         ''' <summary>
@@ -108,8 +107,7 @@ Namespace ContractManagement.Detailed
             objDatabase.Add("@username", UserName)
             objDatabase.Add("@id", pintContractListingID)
             objDatabase.Add("@ItemTypeID", pintItemTypeID)
-            Dim ds As DataSet = CType(objDatabase.Execute(), DataSet)
-            Return ds
+            Return objDatabase.Execute()
 
         End Function
         'Will hold the Mark Items

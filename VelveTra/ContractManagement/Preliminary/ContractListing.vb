@@ -135,7 +135,7 @@ Namespace ContractManagement.Preliminary
             objDatabase.Add("@ContractID", tnContractID)
             objDatabase.Add("@cadinterfaceid", tnCadInterfaceID)
             objDatabase.Add("@SessionGUID", SessionGUID)
-            Dim XMLResult As DataSet = CType(objDatabase.Execute(), DataSet)
+            Dim XMLResult As DataSet = objDatabase.Execute()
 
         End Sub
 
@@ -148,7 +148,7 @@ Namespace ContractManagement.Preliminary
             objDatabase.Add("@username", UserName)
             objDatabase.Add("@ID", tnContractID)
             objDatabase.Add("@SessionGUID", SessionGUID)
-            Dim ds As DataSet = DirectCast(objDatabase.Execute(), DataSet)
+            Dim ds As DataSet = objDatabase.Execute()
 
             'Set the table names
             ds.Tables(0).TableName = "ContractPrelimCADListing"
@@ -183,7 +183,7 @@ Namespace ContractManagement.Preliminary
             ' The optional flag defaults to False and is always sent as @New.
             objDatabase.Add("@New", tblnNewRecord)
             objDatabase.Add("@SessionGUID", SessionGUID)
-            Dim XMLResult As DataSet = CType(objDatabase.Execute(), DataSet)
+            Dim XMLResult As DataSet = objDatabase.Execute()
 
         End Sub
 
