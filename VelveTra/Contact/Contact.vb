@@ -33,12 +33,10 @@ Namespace Contact
         ''' returned as Double.
         ''' </summary>
         Public Function GetMaxEmailSize(ByVal tobjContactDataSet As DataSet) As Double
-            Dim mdblDataSize As Double = 0
             Dim xDP As New Database("p_obj_contact_get_emailsize", ConnectString, True)
             xDP.Add("@username", UserName)
             xDP.Add("@XML", tobjContactDataSet.GetXml)
-            mdblDataSize = xDP.Execute(Database.ResultType.Scalar, , True)
-            Return mdblDataSize
+            Return xDP.Execute(Database.ResultType.Scalar, , True)
         End Function
 
 #End Region

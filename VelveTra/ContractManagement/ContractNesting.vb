@@ -50,7 +50,6 @@ Public Class ContractNesting
                                         ByVal pAngleB As Double, _
                                         ByVal pMemberDepth As Double) As Double
 
-        Dim ReturnValue As Double
 
         Dim AngleA As Double = pAngleA
         Dim AngleB As Double = pAngleB
@@ -91,9 +90,7 @@ Public Class ContractNesting
             ' Rounded up to a whole unit. For length 100, A = B = 60 and depth 200: height 86.60,
             ' base 50, iterated height 50, profile 113.40, width 113.40 * tan 30 = 65.47, so 50 +
             ' 100 + 65.47 = 215.47 returns 216.
-            ReturnValue = Math.Ceiling(IteratedHaunchHeight + HaunchBase * 2 + HaunchWidth)
-
-            Return ReturnValue
+            Return Math.Ceiling(IteratedHaunchHeight + HaunchBase * 2 + HaunchWidth)
 
         Catch ex As Exception
             ' Returns the fitting length unchanged. Double division by zero does not throw, so A +
@@ -570,9 +567,7 @@ Public Class ContractNesting
         database.Add("@username", UserName)
         database.Add("@XML", NestedShapeIDs.GetXml)
 
-        Dim dataset As DataSet = CType(database.Execute(Database.ResultType.DataSet, False, True), DataSet)
-
-        Return dataset
+        Return CType(database.Execute(Database.ResultType.DataSet, False, True), DataSet)
 
 
     End Function

@@ -53,15 +53,12 @@ Namespace Customers
         ''' </summary>
         Public Function GetByEDIReference(ByVal strEDIReference As String) As DataSet
             Dim objDatabase As Database
-            Dim objDataSet As DataSet
 
             objDatabase = New Database("p_obj_customer_getbyedireference", MyBase.ConnectString, True)
             objDatabase.Add("@UserName", MyBase.UserName)
             objDatabase.Add("@EDIReference", strEDIReference)
 
-            objDataSet = objDatabase.Execute(Database.ResultType.DataSet, , True)
-
-            Return objDataSet
+            Return objDatabase.Execute(Database.ResultType.DataSet, , True)
 
         End Function
 

@@ -31,7 +31,6 @@ Public Class ContractNesting
     End Sub
 
     Public Function AllocateandOrder(ByVal pID As Integer, ByVal pNestResultAllocation As DataSet, ByVal pCreatePO As Boolean, ByVal pAutoReleasePO As Boolean, ByVal pAllocateStock As Boolean, ByVal pMode As Integer) As DataSet
-        Dim RetList As DataSet
         Dim om As Database
 
         om = New Database("p_obj_contractnesting_allocate_and_order", Me.ConnectString, True)
@@ -43,9 +42,7 @@ Public Class ContractNesting
         om.Add("@AutoReleasePO", Math.Abs(CInt(pAutoReleasePO)))
         om.Add("@AllocateStock", Math.Abs(CInt(pAllocateStock)))
         om.Add("@Mode", pMode)
-        RetList = om.Execute(Database.ResultType.DataSet, False, True)
-
-        Return RetList
+        Return om.Execute(Database.ResultType.DataSet, False, True)
     End Function
 
     Public Function GetCustomerWizard(ByVal SourceItems As DataSet, ByVal ContractID As Integer, ByVal BatchID As Integer, ByVal MaterialSource As Short, ByVal PrelimAllocations As Short, ByVal UseFreeInventory As Boolean, ByVal UseFreePurchaseOrders As Boolean, ByVal UseSuppliers As Boolean, ByVal Facilities As DataTable, ByVal POFacilityID As Short, ByVal InventoryLookup As String, ByVal MillMinLength As Double, ByVal MillMaxLength As Double, ByVal MillLengthIncrement As Double) As DataSet

@@ -65,7 +65,6 @@ Public Class ContractDetailedNesting
     Public Function AllocateandOrder(ByVal pID As Integer, ByVal pNestResultAllocation As DataSet, ByVal pCreatePO As Boolean, ByVal pAutoReleasePO As Boolean, ByVal pAllocateStock As Boolean) As DataSet
 
         Dim objDB As New Database("p_obj_contractnesting_allocate_and_order", ConnectString, True)
-        Dim objReturnDS As DataSet
 
         objDB.Add("@UserName", UserName)
         objDB.Add("@id", pID)
@@ -78,9 +77,7 @@ Public Class ContractDetailedNesting
         objDB.Add("@AutoReleasePO", Math.Abs(CInt(pAutoReleasePO)))
         objDB.Add("@AllocateStock", Math.Abs(CInt(pAllocateStock)))
 
-        objReturnDS = CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
-
-        Return objReturnDS
+        Return CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
 
     End Function
     '***************************************************************************

@@ -419,8 +419,7 @@ Namespace ContractManagement.Detailed
             With New VelveTra.Support.Database("p_obj_contract_detailedlisting_marks_at_site", ConnectString, True)
                 .Add("@username", UserName)
                 .Add("@id", pintContractListingID)
-                Dim DataSet As DataSet = .Execute(VelveTra.Support.Database.ResultType.DataSet, False, True)
-                Return DataSet
+                Return .Execute(VelveTra.Support.Database.ResultType.DataSet, False, True)
             End With
         End Function
 
@@ -428,8 +427,7 @@ Namespace ContractManagement.Detailed
             With New VelveTra.Support.Database("p_obj_contract_detailedlisting_allocated_items_in_inventory", ConnectString, True)
                 .Add("@username", UserName)
                 .Add("@id", pintContractListingID)
-                Dim DataSet As DataSet = .Execute(VelveTra.Support.Database.ResultType.DataSet, False, True)
-                Return DataSet
+                Return .Execute(VelveTra.Support.Database.ResultType.DataSet, False, True)
             End With
         End Function
 
@@ -477,8 +475,7 @@ Namespace ContractManagement.Detailed
             With New VelveTra.Support.Database("p_obj_salesinvoice_getcontractmarks", ConnectString, True)
                 .Add("@username", UserName)
                 .Add("@id", pintContractID)
-                Dim DataSet As DataSet = .Execute(VelveTra.Support.Database.ResultType.DataSet, False, True)
-                Return DataSet
+                Return .Execute(VelveTra.Support.Database.ResultType.DataSet, False, True)
             End With
         End Function
 
@@ -508,8 +505,7 @@ Namespace ContractManagement.Detailed
                 .Add("@username", UserName)
                 .Add("@ContractID", ContractID)
                 .Add("@ItemTypeID", pintItemTypeID)
-                Dim DataSet As DataSet = .Execute(VelveTra.Support.Database.ResultType.DataSet, False, True)
-                Return DataSet
+                Return .Execute(VelveTra.Support.Database.ResultType.DataSet, False, True)
             End With
         End Function
 #End Region

@@ -62,7 +62,6 @@ Namespace ContractManagement.Preliminary
 
         Public Function AllocateandOrder(ByVal pID As Integer, ByVal pNestResultAllocation As DataSet, ByVal pCreatePO As Boolean,
                                          ByVal pAutoReleasePO As Boolean, ByVal pAllocateStock As Boolean) As DataSet
-            Dim objDS As DataSet
 
 
             Dim objDatabase As Database
@@ -77,9 +76,7 @@ Namespace ContractManagement.Preliminary
             objDatabase.Add("@AutoReleasePO", Math.Abs(CInt(pAutoReleasePO)))
             objDatabase.Add("@AllocateStock", Math.Abs(CInt(pAllocateStock)))
 
-            objDS = objDatabase.Execute(Database.ResultType.DataSet, , True)
-
-            Return objDS
+            Return objDatabase.Execute(Database.ResultType.DataSet, , True)
 
         End Function
 
