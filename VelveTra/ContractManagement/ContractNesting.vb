@@ -393,7 +393,7 @@ Public Class ContractNesting
 
 
         ' rename the column name of the remaining items ItemListingID to ContractMarkPhaseLotItemID
-        If NestSourceType = 2 Then
+        If NestSourceType = enuNestSourceType.PrelimListing Then
             lresultItem.Tables("CoveredMarkItem").Columns("ItemListingID").ColumnName = "SequenceID"
             lresultItem.Tables("UnCoveredMarkItem").Columns("ItemListingID").ColumnName = "SequenceID"
         Else
