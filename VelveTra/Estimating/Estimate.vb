@@ -49,11 +49,8 @@ Public Class Estimate
 	''' </summary>
 	Overrides Function GetByID(ByVal tintEntityID As Integer, Optional ByVal tblnCancelRecentlyUsed As Boolean = False, Optional ByVal strRunAsUser As String = "") As DataSet
 
-		Dim tobjDataSet As DataSet
 
-		tobjDataSet = MyBase.GetByID(tintEntityID)
-
-		Return tobjDataSet
+		Return MyBase.GetByID(tintEntityID)
 
 	End Function
 

@@ -63,15 +63,12 @@ Public Class EstimateAssemblyItemFitting
 	Public Function SaveAsNew(ByVal pobjDataSet As DataSet) As Integer
 
 		Dim oDatabase As Support.Database
-		Dim iReturn As Integer
 
 		oDatabase = New Support.Database("p_obj_estimateassemblyitemfitting_save_as_new", ConnectString)
 		oDatabase.Add("@username", UserName)
 		oDatabase.Add("@XML", pobjDataSet.GetXml)
 
-		iReturn = oDatabase.Execute(Support.Database.ResultType.Scalar)
-
-		Return iReturn
+		Return oDatabase.Execute(Support.Database.ResultType.Scalar)
 
 	End Function
 

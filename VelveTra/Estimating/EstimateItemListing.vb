@@ -77,7 +77,6 @@ Namespace Estimating
         ''' </summary>
         Public Function ItemGetItemUsages(ByVal tnItemID As Integer, Optional ByVal FacilityID As Integer = 1) As DataTable
             Dim objDB As New Support.Database("p_obj_estimate_itemlisting_getitemusages", Me.ConnectString, True)
-            Dim ItemUsage As DataTable
             objDB.Add("@username", Me.UserName)
             objDB.Add("@ItemID", tnItemID)
             objDB.Add("@FacilityID", FacilityID)
@@ -86,8 +85,7 @@ Namespace Estimating
             ' Only a result with exactly one table is accepted. Zero or several tables give
             ' Nothing, while one table with no rows comes back as an empty table.
             If dsUsage.Tables.Count = 1 Then
-                ItemUsage = dsUsage.Tables(0)
-                Return ItemUsage
+                Return dsUsage.Tables(0)
             Else
                 Return Nothing
             End If
@@ -100,7 +98,6 @@ Namespace Estimating
         ''' </summary>
         Public Function GetItemUsageProcesses(ByVal tnItemUsageID As Integer, ByVal tnItemID As Integer, ByVal tnLength As Double, ByVal tnWidth As Double) As DataTable
             Dim objDB As New Support.Database("p_obj_estimate_itemlisting_getusageprocesses", Me.ConnectString, True)
-            Dim Process As DataTable
             objDB.Add("@username", Me.UserName)
             objDB.Add("@ItemUsageID", tnItemUsageID)
             objDB.Add("@ItemID", tnItemID)
@@ -109,8 +106,7 @@ Namespace Estimating
             Dim dsUsage As DataSet = CType(objDB.Execute(VelveTra.Support.Database.ResultType.DataSet, False, True), DataSet)
 
             If dsUsage.Tables.Count = 1 Then
-                Process = dsUsage.Tables(0)
-                Return Process
+                Return dsUsage.Tables(0)
             Else
                 Return Nothing
             End If
@@ -119,7 +115,6 @@ Namespace Estimating
 
         Public Function ItemGetEstimateSupplier(ByVal tnItemID As Integer, ByVal tnEstimateSupplier As Byte, Optional ByVal FacilityID As Integer = 1) As DataRow
             Dim objDB As New Support.Database("p_obj_estimate_itemlisting_getsupplier", Me.ConnectString, True)
-            Dim dr As DataRow
             objDB.Add("@username", Me.UserName)
             objDB.Add("@ItemID", tnItemID)
             objDB.Add("@EstimateSupplier", tnEstimateSupplier)
@@ -129,8 +124,7 @@ Namespace Estimating
             ' Exactly one matching row is required. No match and several matches both give
             ' Nothing, so a caller cannot tell them apart.
             If dsUsage.Tables(0).Rows.Count = 1 Then
-                dr = dsUsage.Tables(0).Rows(0)
-                Return dr
+                Return dsUsage.Tables(0).Rows(0)
             Else
                 Return Nothing
             End If
@@ -139,7 +133,6 @@ Namespace Estimating
 
         Public Function GetFittingProperties(ByVal tnItemUsageID As Integer, ByVal tnLength As Double) As DataRow
             Dim objDB As New Support.Database("p_obj_estimate_itemlisting_getusagefittingpercentages", Me.ConnectString, True)
-            Dim dr As DataRow
             objDB.Add("@username", Me.UserName)
             objDB.Add("@ItemUsageID", tnItemUsageID)
             objDB.Add("@Length", tnLength)
@@ -148,9 +141,7 @@ Namespace Estimating
             ' Same rule as the supplier lookup: a row is returned only when exactly one row
             ' matches, otherwise Nothing.
             If dsUsage.Tables(0).Rows.Count = 1 Then
-                dr = dsUsage.Tables(0).Rows(0)
-
-                Return dr
+                Return dsUsage.Tables(0).Rows(0)
             Else
                 Return Nothing
             End If

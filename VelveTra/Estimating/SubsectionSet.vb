@@ -35,14 +35,12 @@ Public Class SubsectionSet : Inherits VelveTra.Base.BaseBusinessObject
             Throw New Exception("This object does not support export functionality") 
         End If
 
-        Dim val As String = ""
 
         Dim lobjDatabase As New VelveTra.Support.Database(StoredProcExport, connectstring)
         lobjDatabase.Add("@username", username)
         lobjDatabase.Add("@SetTypeID", ptype)
 
-        val = lobjDatabase.Execute(Support.Database.ResultType.Xml)
-        Return val
+        Return lobjDatabase.Execute(Support.Database.ResultType.Xml)
     End Function
 End Class
 End Namespace
