@@ -50,9 +50,7 @@ Public Class Inventory
             Dim lobjDatabase As New Database("p_obj_contract_detailedlisting_get_phase_marks", ConnectString)
             lobjDatabase.Add("@username", UserName)
             lobjDatabase.Add("@PhaseID", pPhaseID)
-            Dim ds As DataSet
-            ds = lobjDatabase.Execute(Database.ResultType.DataSet)
-            Return ds
+            Return lobjDatabase.Execute(Database.ResultType.DataSet)
         Catch ex As Exception
             Return New DataSet
         End Try

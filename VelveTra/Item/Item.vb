@@ -165,9 +165,7 @@ Namespace Item
             db.Add("@username", UserName)
             db.Add("@id", tnSectionTypeID)
 
-            Dim ds As DataSet = db.Execute(Database.ResultType.DataSet, False, True)
-
-            Return ds
+            Return db.Execute(Database.ResultType.DataSet, False, True)
         End Function
         ''' <summary>
         ''' Builds a three-level set: Item History, then Transactions, then Transaction Details. The
@@ -419,9 +417,7 @@ Namespace Item
             db.Add("@SectionSize", tsSectionSize)
             db.Add("@ItemID", tiItemID)
 
-            Dim ds As DataSet = db.Execute(Database.ResultType.DataSet, False, True)
-
-            Return ds
+            Return db.Execute(Database.ResultType.DataSet, False, True)
         End Function
 
         Public Function GetAlternateGradeItems(ByVal ItemID As Integer) As System.Data.DataSet
@@ -429,9 +425,7 @@ Namespace Item
             db.Add("@username", UserName)
             db.Add("@id", ItemID)
 
-            Dim ds As DataSet = db.Execute(Database.ResultType.DataSet, False, True)
-
-            Return ds
+            Return db.Execute(Database.ResultType.DataSet, False, True)
         End Function
 
         ''' <summary>
@@ -521,14 +515,11 @@ Namespace Item
             'Returns:   A string contain the results of the export
             Dim db As Database
 
-            Dim strBuffer As String = ""
 
             db = New Database("p_obj_item_export_customerprices", ConnectString, True)
             db.Add("@username", UserName)
 
-            strBuffer = db.Execute(Database.ResultType.Xml, False, True)
-
-            Return strBuffer
+            Return db.Execute(Database.ResultType.Xml, False, True)
 
         End Function
 

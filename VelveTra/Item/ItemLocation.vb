@@ -97,9 +97,7 @@ Namespace Item
       objDatabase.Add("@XML", pobjDataSet.GetXml())
 
       ' The scalar is converted implicitly to Integer, so a DBNull or non-numeric result throws.
-      Dim retVal As Integer = objDatabase.Execute(VelveTra.Support.Database.ResultType.Scalar, False, True)
-
-      Return retVal
+      Return objDatabase.Execute(VelveTra.Support.Database.ResultType.Scalar, False, True)
     End Function
 
   End Class

@@ -46,16 +46,13 @@ Public Class SectionType
     ''' </summary>
     Public Function GetExtended(ByVal tnItemID As Integer) As DataSet
 
-        Dim lDs As DataSet
 
         Dim Db = New Support.Database("p_obj_sectiontype_getbyid_ex", Me.ConnectString, True)
 
         Db.Add("@username", Me.UserName)
         Db.Add("@id", tnItemID)
 
-        lDs = Db.Execute(Support.Database.ResultType.DataSet, False, True)
-
-        Return lDs
+        Return Db.Execute(Support.Database.ResultType.DataSet, False, True)
 
     End Function
 
@@ -103,14 +100,12 @@ Public Class SectionType
     ''' </summary>
     Public Function GetLinearWeightCalcWithEach() As DataSet
 
-        Dim lDs As DataSet
         ' Both lookup getters call the same procedure and differ only in the lookup name they
         ' send.
         Dim Db = New Support.Database("p_obj_lookup_search", Me.ConnectString, True)
         Db.Add("@username", Me.UserName)
         Db.Add("@name", "LINEARWEIGHTCALCTYPEWITHEACH")
-        lDs = Db.Execute(Support.Database.ResultType.DataSet, False, True)
-        Return lDs
+        Return Db.Execute(Support.Database.ResultType.DataSet, False, True)
     End Function
 
     ''' <summary>
@@ -118,12 +113,10 @@ Public Class SectionType
     ''' </summary>
     Public Function GetNonLinearWeightCalcWithEach() As DataSet
 
-        Dim lDs As DataSet
         Dim Db = New Support.Database("p_obj_lookup_search", Me.ConnectString, True)
         Db.Add("@username", Me.UserName)
         Db.Add("@name", "NONLINEARWEIGHTCALCTYPEWITHEACH")
-        lDs = Db.Execute(Support.Database.ResultType.DataSet, False, True)
-        Return lDs
+        Return Db.Execute(Support.Database.ResultType.DataSet, False, True)
     End Function
 
     ''' <summary>

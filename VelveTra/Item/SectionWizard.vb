@@ -158,9 +158,7 @@ Public Class SectionWizard
         Db.Add("@UpdatedData", updatedData)
         Db.Add("@ApplyMaskToNewData", applyMaskToNewData)
         Db.Add("@RemoveEmptyParents", removeEmptyParents)
-        Dim affectedData As DataSet = Db.Execute(Support.Database.ResultType.DataSet, False, True)
-
-        Return affectedData
+        Return Db.Execute(Support.Database.ResultType.DataSet, False, True)
     End Function
 
 End Class

@@ -37,12 +37,10 @@ Namespace Obsolete
     ''' the DataSet nor its tables are renamed, so callers must rely on the procedure's own names.
     ''' </summary>
     Public Function GetItemCuts(ByVal pintReservationID As Integer, ByVal pintItemID As Integer) As DataSet
-      Dim objItemReservation As DataSet
       Dim objWOTDB As New Database("p_obj_ItemReservation_Getcuts", ConnectString, True)
       objWOTDB.Add("@ItemReservationID", pintReservationID)
       objWOTDB.Add("@ItemID", pintItemID)
-      objItemReservation = objWOTDB.Execute(Database.ResultType.DataSet, False, True)
-      Return objItemReservation
+      Return objWOTDB.Execute(Database.ResultType.DataSet, False, True)
     End Function
   End Class
 End Namespace
