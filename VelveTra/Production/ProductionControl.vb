@@ -187,9 +187,7 @@ Namespace Production
 				objDB.Add("@MoveForwards", 0)
 			End If
 
-			Dim dsReturn As DataSet = CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
-
-			Return dsReturn
+			Return CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
 		End Function
 
 		Public Function SearchProductionProcessMoveHistory(ByVal tarrParameters() As Object) As dataset
@@ -338,8 +336,7 @@ Namespace Production
 			objDB.Add("@username", UserName)
 			objDB.Add("@XML", ContractMarkPhaseLotItems.GetXml)
 
-			Dim objDSCAM As DataSet = CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
-			Return objDSCAM
+			Return CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
 
 		End Function
 
@@ -349,8 +346,7 @@ Namespace Production
 			objDB.Add("@username", UserName)
 			objDB.Add("@XML", DXFCuttingPlans.GetXml)
 
-			Dim objDSCAM As DataSet = CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
-			Return objDSCAM
+			Return CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
 
 		End Function
 

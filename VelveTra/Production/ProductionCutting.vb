@@ -51,10 +51,7 @@ Namespace Production
 			objDB.Add("@ItemReservationID", pintReservationID)
 			objDB.Add("@ItemID", pintItemID)
 
-			Dim objDataSet As DataSet = CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
-
-
-			Return objDataSet
+			Return CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
 
 		End Function
 
@@ -132,9 +129,7 @@ Namespace Production
 			' A facility of 0 is not sent, so the procedure's default applies.
 			If pintFacilityID <> 0 Then objDB.Add("@FacilityID", pintFacilityID)
 
-			Dim dsReturn As DataSet = CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
-
-			Return dsReturn
+			Return CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
 		End Function
 
 		Public Function GetNotForProcurementPlans(ByVal pintcontractID As Integer, ByVal pintPhaseID As Integer, ByVal pintLotID As Integer) As DataSet
@@ -146,9 +141,7 @@ Namespace Production
 			objDB.Add("@PhaseID", pintPhaseID)
 			objDB.Add("@LotID", pintLotID)
 
-			Dim dsReturn As DataSet = CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
-
-			Return dsReturn
+			Return CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
 		End Function
 
 
@@ -233,9 +226,7 @@ Namespace Production
 			Dim objDB As New Support.Database("p_obj_production_cutting_completed_contract_inventory", ConnectString, True)
 			objDB.Add("@username", UserName)
 			objDB.Add("@id", pintContractListingID)
-			Dim objDataset As DataSet = CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
-
-			Return objDataset
+			Return CType(objDB.Execute(Support.Database.ResultType.DataSet, False, True), DataSet)
 
 		End Function
 
@@ -250,17 +241,14 @@ Namespace Production
 
 			TableAlias1 = "InventoryTransfer"
 
-			Dim dstemp As DataSet = MyBase.GetUserFieldData(pIntID)
-
-			Return dstemp
+			Return MyBase.GetUserFieldData(pIntID)
 
 		End Function
 
 		Public Overrides Function GetUserFields() As DataSet
 
 			TableAlias1 = "InventoryTransfer"
-			Dim dsTemp As DataSet = MyBase.GetUserFields()
-			Return dsTemp
+			Return MyBase.GetUserFields()
 
 
 		End Function

@@ -46,8 +46,7 @@ Namespace Production
             ldb.Add("@username", Me.UserName)
             ldb.Add("@PWOCID", pintPWOCID)
             ldb.Add("@NoteID", pintNoteID)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
 
     End Class

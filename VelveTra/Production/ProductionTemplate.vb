@@ -60,9 +60,7 @@ Namespace Production
             ldb.Add("@username", Me.UserName)
             ldb.Add("@XML", pobjDataSet.GetXml())
 
-            Dim lint As Integer = CInt(ldb.Execute(Support.Database.ResultType.Scalar, False, True))
-
-            Return lint
+            Return CInt(ldb.Execute(Support.Database.ResultType.Scalar, False, True))
 
         End Function
     End Class

@@ -44,8 +44,7 @@ Namespace Production
             ldb.Add("@username", Me.UserName)
             ldb.Add("@lookup_name", "CONTRACTMARKSBYCONTRACT")
             ldb.Add("@p1", pintContractID)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
 
         Public Function GetContractItemsByContract(ByVal pintContractID As Integer) As DataSet
@@ -53,8 +52,7 @@ Namespace Production
             ldb.Add("@username", Me.UserName)
             ldb.Add("@lookup_name", "CONTRACTITEMSBYCONTRACT")
             ldb.Add("@p1", pintContractID)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
 
         ''' <summary>
@@ -66,8 +64,7 @@ Namespace Production
             ldb.Add("@username", Me.UserName)
             ldb.Add("@id", pintProductionWorkOrderID)
             ldb.Add("@ContractMarkID", pintContractMarkID)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
 
         Public Function GetWorkOrderContractMarks(ByVal pintContractMarkID As Integer) As DataSet
@@ -75,8 +72,7 @@ Namespace Production
             ldb.Add("@username", Me.UserName)
             ldb.Add("@ContractMarkID", pintContractMarkID)
             ldb.Add("@AddNew", True)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
 
         Public Sub AddWorkOrderContractMarks(ByVal pintProductionWorkOrderID As Integer, ByRef pobjDataSet As DataSet)
@@ -95,8 +91,7 @@ Namespace Production
             ldb.Add("@username", Me.UserName)
             ldb.Add("@id", pintProductionWorkOrderID)
             ldb.Add("@ContractItemID", pintContractItemID)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
 
         Public Function GetWorkOrderContractItems(ByVal pintContractItemID As Integer) As DataSet
@@ -104,8 +99,7 @@ Namespace Production
             ldb.Add("@username", Me.UserName)
             ldb.Add("@ContractItemID", pintContractItemID)
             ldb.Add("@AddNew", True)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
 
 
@@ -133,18 +127,14 @@ Namespace Production
             Dim ldb As New Support.Database("p_obj_productionworkorder_search_bycontract", Me.ConnectString, True)
             ldb.Add("@username", Me.UserName)
             ldb.Add("@ID", pintContractID)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
         Public Function GetWorkOrdersForContract(ByVal pintContractID As Integer, ByVal pintPhaseID As Integer) As DataSet
             Dim ldb As New Support.Database("p_obj_productionworkorder_search_bycontract", Me.ConnectString, True)
             ldb.Add("@username", Me.UserName)
             ldb.Add("@ID", pintContractID)
             ldb.Add("@PhaseID", pintPhaseID)
-            Dim lds As DataSet = ldb.Execute(Support.Database.ResultType.DataSet, False, True)
-
-            Return lds
+            Return ldb.Execute(Support.Database.ResultType.DataSet, False, True)
         End Function
 
         ''' <summary>

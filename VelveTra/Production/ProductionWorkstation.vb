@@ -86,8 +86,7 @@ Namespace Production
             s.Add("@username", UserName)
             s.Add("@XML", pobjDataSet.GetXml())
             s.Add("@Script", pobjDataSet.Tables(0).Rows(0).Item(("FeedbackScript")))
-            Dim Results As Integer = s.Execute(Database.ResultType.Scalar, False, True)
-            Return Results
+            Return s.Execute(Database.ResultType.Scalar, False, True)
         End Function
 
         Public Function GetNestingMachineName(pworkstationID As Integer) As String

@@ -44,9 +44,7 @@ Namespace QS
             s.Add("@QSCategoryID", intQSCategoryID)
             s.Add("@QSAnalysisCategoryName", strQSAnalysisCategoryName)
             s.Add("@QSAnalysisCategoryDescription", strQSAnalysisCategoryDescription)
-            Dim intQSCategoryRuleID As Integer = s.Execute(Database.ResultType.Scalar, False, True)
-
-            Return intQSCategoryRuleID
+            Return s.Execute(Database.ResultType.Scalar, False, True)
 
         End Function
 
@@ -61,9 +59,7 @@ Namespace QS
             s.Add("@username", UserName)
             s.Add("@QSAnalysisID", intQSAnalysisID)
             s.Add("@QSCategorySetID", intQSCategorySetID)
-            Dim intQSCategoryRuleID As Integer = s.Execute(Database.ResultType.Scalar, False, True)
-
-            Return intQSCategoryRuleID
+            Return s.Execute(Database.ResultType.Scalar, False, True)
 
         End Function
 
@@ -83,8 +79,7 @@ Namespace QS
             s.Add("@username", UserName)
             s.Add("@QSAnalysisID", pQSAnalysisID)
             s.Add("@QSAnalysisCategories", pQSAnalysisCategoryID.GetXml)
-            Dim returnValue As Integer = s.Execute(Database.ResultType.Scalar, False, True)
-            Return returnValue
+            Return s.Execute(Database.ResultType.Scalar, False, True)
 
         End Function
 
@@ -95,8 +90,7 @@ Namespace QS
             Dim s As New Database("p_obj_qs_analysis_category_delete_itemlistings", ConnectString, True)
             s.Add("@username", UserName)
             s.Add("@QSAnalysisListingID", pQSAnalysisListingID)
-            Dim intResult As Integer = s.Execute(Database.ResultType.Scalar, False, True)
-            Return intResult
+            Return s.Execute(Database.ResultType.Scalar, False, True)
         End Function
 
         ''' <summary>
@@ -107,8 +101,7 @@ Namespace QS
             Dim s As New Database("p_obj_qs_analysis_category_save_as_new", ConnectString, True)
             s.Add("@username", UserName)
             s.Add("@XML", pobjDataSet.GetXml())
-            Dim returnValue As Integer = s.Execute(Database.ResultType.Scalar, False, True)
-            Return returnValue
+            Return s.Execute(Database.ResultType.Scalar, False, True)
         End Function
 
     End Class

@@ -49,8 +49,7 @@ Namespace QS
             Dim s As New Database("p_obj_qs_category_save_as_new", ConnectString, True)
             s.Add("@username", UserName)
             s.Add("@XML", pobjDataSet.GetXml())
-            Dim returnValue As Integer = s.Execute(Database.ResultType.Scalar, False, True)
-            Return returnValue
+            Return s.Execute(Database.ResultType.Scalar, False, True)
         End Function
 
     End Class
