@@ -137,9 +137,7 @@ Namespace Suppliers
             objDB.Add("@UserName", UserName)
             objDB.Add("@Email", strEmail)
 
-            Dim objDS As DataSet = CType(objDB.Execute(Database.ResultType.DataSet, False, True), DataSet)
-
-            Return objDS
+            Return CType(objDB.Execute(Database.ResultType.DataSet, False, True), DataSet)
             'Code end
         End Function
 
@@ -155,9 +153,7 @@ Namespace Suppliers
             objDB.Add("@UserName", UserName)
             objDB.Add("@Email", strEmail)
 
-            Dim objDS As DataSet = CType(objDB.Execute(Database.ResultType.DataSet, False, True), DataSet)
-
-            Return objDS
+            Return CType(objDB.Execute(Database.ResultType.DataSet, False, True), DataSet)
             'Code end
         End Function
 

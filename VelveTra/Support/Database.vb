@@ -942,8 +942,7 @@ Public Class Database
 
     Private Function ValidateCertificate(sender As Object, certificate As X509Certificate, chain As X509Chain, sslPolicyErrors As Net.Security.SslPolicyErrors) As Boolean
         ' Accepts a server certificate only when there are no SSL policy errors.
-        Dim val As Boolean = (sslPolicyErrors = Net.Security.SslPolicyErrors.None)
-        Return val
+        Return (sslPolicyErrors = Net.Security.SslPolicyErrors.None)
     End Function
 
 End Class

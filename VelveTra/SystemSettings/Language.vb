@@ -23,11 +23,9 @@ Public Class Language
     ''' Returns the settings procedure's single scalar for the language code as an Integer.
     ''' </summary>
     Public Function GetRTLLanguageSetting(ByVal tcLanguageCode As String) As Integer
-        Dim lintReturn As Integer
         Dim db As New Support.Database("p_obj_language_get_language_settings", Me.ConnectString, True)
         db.Add("@LanguageCode", tcLanguageCode)
-        lintReturn = db.Execute(Support.Database.ResultType.Scalar, False, True)
-        Return lintReturn
+        Return db.Execute(Support.Database.ResultType.Scalar, False, True)
     End Function
 
     ''' <summary>

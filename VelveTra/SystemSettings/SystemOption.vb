@@ -104,8 +104,7 @@ Public Class SystemOption
             Dim objDb As New Database("p_obj_systemoption_getoptionbyid", Me.ConnectString, True)
             objDb.Add("@UserName", Me.UserName)
             objDb.Add("@id", pOptionID)
-            Dim dtsResult As DataSet = objDb.Execute(Database.ResultType.DataSet, False, True)
-            Return dtsResult
+            Return objDb.Execute(Database.ResultType.DataSet, False, True)
 
         Catch ex As Exception
             Return Nothing

@@ -149,12 +149,9 @@ Public Class SystemTools
     ''' <remarks></remarks>
     Function GetSystemDetails() As DataSet
         Dim lobjDatabase As Support.Database
-        Dim ldstReturn As DataSet
 
         lobjDatabase = New Support.Database("p_obj_system_details", ConnectString, True)
-        ldstReturn = lobjDatabase.Execute(Support.Database.ResultType.DataSet, False, True)
-
-        Return ldstReturn
+        Return lobjDatabase.Execute(Support.Database.ResultType.DataSet, False, True)
 
     End Function
 
@@ -357,14 +354,11 @@ Public Class SystemTools
     ''' <remarks></remarks>
     Function GetBusinessObjectIDFromName(ByVal ObjectName As String, ByVal BusinessObjectName As String) As Integer
         Dim lobjDatabase As Support.Database
-        Dim lintReturn As Integer
 
         lobjDatabase = New Support.Database("p_obj_systemobject_get_id_from_name", ConnectString, True)
         lobjDatabase.Add("@ObjectName", ObjectName)
         lobjDatabase.Add("@BusinessObjectName", BusinessObjectName)
-        lintReturn = lobjDatabase.Execute(Support.Database.ResultType.Scalar, False, True)
-
-        Return lintReturn
+        Return lobjDatabase.Execute(Support.Database.ResultType.Scalar, False, True)
 
     End Function
 End Class

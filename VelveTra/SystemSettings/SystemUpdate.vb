@@ -67,8 +67,7 @@ Public Class SystemUpdate
         Dim ds As DataSet = objDatabase.Execute(Support.Database.ResultType.DataSet, False, True)
         ds.DataSetName = "Updateversions"
         If ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0 Then
-            Dim strVersion As String = ds.Tables(0).Rows(0)("Version")
-            Return strVersion
+            Return ds.Tables(0).Rows(0)("Version")
         End If
 
         ' With no row, the Integer 0 converts to the string "0", so callers must check for "0"

@@ -32,8 +32,7 @@ Public Class TransactionInterfaceLog
             .Add("@LogTypeID", pLogTypeID)
             .Add("@LogDetails", pLogEntry)
             .Add("@Name", pName)
-            Dim lintID As String = .Execute(VelveTra.Support.Database.ResultType.Scalar, False, True)
-            Insert = lintID
+            Insert = .Execute(VelveTra.Support.Database.ResultType.Scalar, False, True)
         End With
     End Function
 End Class
