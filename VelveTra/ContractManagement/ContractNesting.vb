@@ -50,7 +50,6 @@ Public Class ContractNesting
                                         ByVal pAngleB As Double, _
                                         ByVal pMemberDepth As Double) As Double
 
-
         Dim AngleA As Double = pAngleA
         Dim AngleB As Double = pAngleB
         Dim AngleC As Double = 180 - (pAngleA + pAngleB)

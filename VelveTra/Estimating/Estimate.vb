@@ -49,7 +49,6 @@ Public Class Estimate
 	''' </summary>
 	Overrides Function GetByID(ByVal tintEntityID As Integer, Optional ByVal tblnCancelRecentlyUsed As Boolean = False, Optional ByVal strRunAsUser As String = "") As DataSet
 
-
 		Return MyBase.GetByID(tintEntityID)
 
 	End Function

@@ -35,7 +35,6 @@ Public Class SubsectionSet : Inherits VelveTra.Base.BaseBusinessObject
             Throw New Exception("This object does not support export functionality") 
         End If
 
-
         Dim lobjDatabase As New VelveTra.Support.Database(StoredProcExport, connectstring)
         lobjDatabase.Add("@username", username)
         lobjDatabase.Add("@SetTypeID", ptype)

@@ -515,7 +515,6 @@ Namespace Item
             'Returns:   A string contain the results of the export
             Dim db As Database
 
-
             db = New Database("p_obj_item_export_customerprices", ConnectString, True)
             db.Add("@username", UserName)
 

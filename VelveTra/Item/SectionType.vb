@@ -46,7 +46,6 @@ Public Class SectionType
     ''' </summary>
     Public Function GetExtended(ByVal tnItemID As Integer) As DataSet
 
-
         Dim Db = New Support.Database("p_obj_sectiontype_getbyid_ex", Me.ConnectString, True)
 
         Db.Add("@username", Me.UserName)
