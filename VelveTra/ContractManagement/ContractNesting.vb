@@ -168,9 +168,9 @@ Public Class ContractNesting
             lobjDatabase.Add("@GripendZone", pGripendZone)
         End If
         If pUseEndZone Then
-            lobjDatabase.Add("@NonUseEndZone", 1)
-        Else
             lobjDatabase.Add("@NonUseEndZone", 0)
+        Else
+            lobjDatabase.Add("@NonUseEndZone", 1)
         End If
         lobjDatabase.Add("@Mode", pMode)
 
