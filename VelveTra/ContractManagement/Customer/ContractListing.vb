@@ -54,11 +54,13 @@ Public Class ContractListing
         ' the alias is switched before the base call.
         TableAlias1 = "CustomerListing"
         GetUserFieldData = MyBase.GetUserFieldData(pIntID)
+        TableAlias1 = "ContractListing"
     End Function
 
     Public Overrides Function GetUserFields() As DataSet
         TableAlias1 = "CustomerListing"
         GetUserFields = MyBase.GetUserFields
+        TableAlias1 = "ContractListing"
     End Function
 
     Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As DataSet)
