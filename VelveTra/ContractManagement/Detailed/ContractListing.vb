@@ -514,16 +514,24 @@ Namespace ContractManagement.Detailed
 
         Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As System.Data.DataSet
             ' The base user-field lookup reads TableAlias1, so the alias is switched to
-            ' ContractDetailedListing before the call. It is not switched back afterwards here.
+            ' ContractDetailedListing before the call and restored to ContractListing afterwards.
             TableAlias1 = "ContractDetailedListing"
-            Return MyBase.GetUserFieldData(pIntID)
+            Try
+                Return MyBase.GetUserFieldData(pIntID)
+            Finally
+                TableAlias1 = "ContractListing"
+            End Try
         End Function
 
         Public Overrides Function GetUserFields() As System.Data.DataSet
-            ' As above, the alias is set to ContractDetailedListing and left at that value after
-            ' the base call returns.
+            ' As above, the alias is set to ContractDetailedListing and restored to ContractListing
+            ' after the base call returns.
             TableAlias1 = "ContractDetailedListing"
-            Return MyBase.GetUserFields()
+            Try
+                Return MyBase.GetUserFields()
+            Finally
+                TableAlias1 = "ContractListing"
+            End Try
         End Function
 
         Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As System.Data.DataSet)
