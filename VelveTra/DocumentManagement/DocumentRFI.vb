@@ -345,18 +345,20 @@ Public Class DocumentRFI
     End Sub
     ''' <summary>
     ''' User fields are read under the DocumentRFI alias, not DocumentTransmittal. This override
-    ''' leaves TableAlias1 set to DocumentRFI after it returns.
+    ''' restores TableAlias1 to DocumentTransmittal after it returns.
     ''' </summary>
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
         TableAlias1 = "DocumentRFI"
         GetUserFieldData = MyBase.GetUserFieldData(pIntID)
+        TableAlias1 = "DocumentTransmittal"
     End Function
     ''' <summary>
-    ''' This also leaves TableAlias1 as DocumentRFI afterwards.
+    ''' This also restores TableAlias1 to DocumentTransmittal afterwards.
     ''' </summary>
     Public Overrides Function GetUserFields() As DataSet
         TableAlias1 = "DocumentRFI"
         GetUserFields = MyBase.GetUserFields()
+        TableAlias1 = "DocumentTransmittal"
     End Function
     ''' <summary>
     ''' TableAlias1 is switched to DocumentRFI for the base call, then DocumentTransmittal is
