@@ -35,7 +35,7 @@ Namespace Estimating
             Me.StoredProcDelete = "p_obj_estimate_itemlisting_delete"
             Me.StoredProcSearch = ""
             Me.StoredProcGetByID = "p_obj_estimate_itemlisting_getbyid"
-            Me.StoredProcDeleteByID = "p_obj_estimate_itemlistingn_deletebyid"
+            Me.StoredProcDeleteByID = "p_obj_estimate_itemlisting_deletebyid"
 
         End Sub
 #End Region
