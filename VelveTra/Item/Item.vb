@@ -480,14 +480,14 @@ Namespace Item
             'Returns:   True, if successful; otherwise, False.
 
             Dim bolSuccess As Boolean = True
-            Dim strOriginalExportProcedure As String = String.Empty
+            Dim strOriginalImportProcedure As String = String.Empty
             Dim strOriginalTableAlias1 As String = String.Empty
 
 
             Try
                 'Temporarily change the import procedure used for this entity so that
                 'import mapping contains the correct column names.
-                strOriginalExportProcedure = StoredProcExport
+                strOriginalImportProcedure = StoredProcImport
                 strOriginalTableAlias1 = TableAlias1
 
                 StoredProcImport = "p_obj_item_import_unitprices"
@@ -495,11 +495,11 @@ Namespace Item
                 bolSuccess = Import(pXMLFileName, pBatchSize)
 
             Catch Exception As Exception
-                ' Do nothing
+                bolSuccess = False
             Finally
                 ' The Finally block runs whether Import returns or throws, so the swapped
                 ' procedure and alias are replaced before the method returns.
-                StoredProcImport = strOriginalExportProcedure
+                StoredProcImport = strOriginalImportProcedure
                 TableAlias1 = strOriginalTableAlias1
             End Try
 
@@ -533,13 +533,13 @@ Namespace Item
             'Returns:   True, if successful; otherwise, False.
 
             Dim bolSuccess As Boolean = True
-            Dim strOriginalExportProcedure As String = String.Empty
+            Dim strOriginalImportProcedure As String = String.Empty
             Dim strOriginalTableAlias1 As String = String.Empty
 
             Try
                 'Temporarily change the import procedure used for this entity so that
                 'import mapping contains the correct column names.
-                strOriginalExportProcedure = StoredProcExport
+                strOriginalImportProcedure = StoredProcImport
                 strOriginalTableAlias1 = TableAlias1
 
                 StoredProcImport = "p_obj_item_import_customerprices"
@@ -547,11 +547,11 @@ Namespace Item
                 bolSuccess = Import(pXMLFileName, pBatchSize)
 
             Catch Exception As Exception
-                ' Do nothing
+                bolSuccess = False
             Finally
                 ' Runs on success and on failure alike, so the swapped values do not last beyond
                 ' this call.
-                StoredProcImport = strOriginalExportProcedure
+                StoredProcImport = strOriginalImportProcedure
                 TableAlias1 = strOriginalTableAlias1
             End Try
 
@@ -604,13 +604,13 @@ Namespace Item
             'Returns:   True, if successful; otherwise, False.
 
             Dim bolSuccess As Boolean = True
-            Dim strOriginalExportProcedure As String = String.Empty
+            Dim strOriginalImportProcedure As String = String.Empty
             Dim strOriginalTableAlias1 As String = String.Empty
 
             Try
                 'Temporarily change the import procedure used for this entity so that
                 'import mapping contains the correct column names.
-                strOriginalExportProcedure = StoredProcExport
+                strOriginalImportProcedure = StoredProcImport
                 strOriginalTableAlias1 = TableAlias1
 
                 StoredProcImport = "p_obj_item_import_supplierlength"
@@ -618,11 +618,11 @@ Namespace Item
                 bolSuccess = Import(pXMLFileName, pBatchSize)
 
             Catch Exception As Exception
-                ' Do nothing
+                bolSuccess = False
             Finally
                 ' Runs on success and on failure alike, so the swapped values do not last beyond
                 ' this call.
-                StoredProcImport = strOriginalExportProcedure
+                StoredProcImport = strOriginalImportProcedure
                 TableAlias1 = strOriginalTableAlias1
             End Try
 
