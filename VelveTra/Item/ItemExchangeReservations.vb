@@ -39,11 +39,15 @@ Namespace Item
     ''' </summary>
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
       TableAlias1 = "InventoryTransfer"
-      Return (MyBase.GetUserFieldData(pIntID))
+      Dim objUserFieldData As DataSet = MyBase.GetUserFieldData(pIntID)
+      TableAlias1 = "ItemInventoryExchange"
+      Return (objUserFieldData)
     End Function
     Public Overrides Function GetUserFields() As DataSet
       TableAlias1 = "InventoryTransfer"
-      Return (MyBase.GetUserFields)
+      Dim objUserFields As DataSet = MyBase.GetUserFields
+      TableAlias1 = "ItemInventoryExchange"
+      Return (objUserFields)
     End Function
     Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As DataSet)
       TableAlias1 = "InventoryTransfer"
