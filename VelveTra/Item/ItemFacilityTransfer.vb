@@ -43,11 +43,15 @@ Namespace Item
 
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
       TableAlias1 = "InventoryTransfer"
-      Return (MyBase.GetUserFieldData(pIntID))
+      Dim dsUserFieldData As DataSet = MyBase.GetUserFieldData(pIntID)
+      TableAlias1 = "ItemInventoryTransfer"
+      Return dsUserFieldData
     End Function
     Public Overrides Function GetUserFields() As DataSet
       TableAlias1 = "InventoryTransfer"
-      Return (MyBase.GetUserFields)
+      Dim dsUserFields As DataSet = MyBase.GetUserFields
+      TableAlias1 = "ItemInventoryTransfer"
+      Return dsUserFields
     End Function
     Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As DataSet)
       TableAlias1 = "InventoryTransfer"
