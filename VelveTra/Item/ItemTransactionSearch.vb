@@ -28,7 +28,7 @@ Namespace Item
             StoredProcDeleteByID = "p_obj_iteminventorytransaction_deletebyid"
             StoredProcSearch = "p_obj_iteminventorytrans_search"
 
-            StoredProcGetByID = "p_obj_Item_getbyid"
+            StoredProcGetByID = "p_obj_iteminventorytransaction_getbyid"
         End Sub
     End Class
 End Namespace
