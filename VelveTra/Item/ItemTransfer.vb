@@ -52,11 +52,15 @@ Namespace Item
     ''' </summary>
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
       TableAlias1 = "InventoryTransfer"
-      Return (MyBase.GetUserFieldData(pIntID))
+      Dim objResult As DataSet = MyBase.GetUserFieldData(pIntID)
+      TableAlias1 = "ItemInventoryTransfer"
+      Return (objResult)
     End Function
     Public Overrides Function GetUserFields() As DataSet
       TableAlias1 = "InventoryTransfer"
-      Return (MyBase.GetUserFields)
+      Dim objResult As DataSet = MyBase.GetUserFields
+      TableAlias1 = "ItemInventoryTransfer"
+      Return (objResult)
     End Function
     Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As DataSet)
       TableAlias1 = "InventoryTransfer"
