@@ -156,6 +156,8 @@ Public Class SectionType
             ' Any load failure is reported with this one message, and the original exception is
             ' dropped.
             Throw New Exception("Invalid file format")
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
         End Try
 
         Dim lintCurrentRecord As Integer
@@ -248,6 +250,8 @@ Public Class SectionType
                 End If
             End While
 
+            lblnResult = True
+
         Catch ex As Exception
             ' An exception stops the remaining batches, but batches already sent are not undone.
             MsgBox(ex.Message)
@@ -274,6 +278,8 @@ Public Class SectionType
             sw = Nothing
 
         End Try
+
+        Return lblnResult
 
     End Function
 
