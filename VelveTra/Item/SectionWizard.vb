@@ -87,7 +87,7 @@ Public Class SectionWizard
                 ' lxmlNode is Nothing and the insert throws.
                 lxmlNode = lDoc.SelectSingleNode("/root/SectionLibrary/Region[@RID=""" & lstrSectionTypeRegionID & """]")
 
-                lxmlNode.InsertAfter(lxmlElement, lxmlNode.ChildNodes(lxmlNode.SelectNodes("/root/SectionLibrary/Region/SectionType").Count - 1))
+                lxmlNode.InsertAfter(lxmlElement, lxmlNode.SelectSingleNode("SectionType[last()]"))
 
             End If
 
@@ -117,7 +117,11 @@ Public Class SectionWizard
         Dim XMLDoc As New XmlTextReader(pXMLFileName)
         XMLDoc.XmlResolver = Nothing
         Dim ldocXml As New XmlDocument
-        ldocXml.Load(XMLDoc)
+        Try
+            ldocXml.Load(XMLDoc)
+        Finally
+            XMLDoc.Close()
+        End Try
 
         Dim Db As Support.Database
         Dim DS As DataSet
