@@ -139,15 +139,17 @@ Public Class ProductionAssembly
     End Property
 
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
-        ' Switched to InventoryTransfer for the base lookup; it is left that way after the call
-        ' returns.
+        ' Switched to InventoryTransfer for the base lookup; the production alias is restored after
+        ' the call returns.
         TableAlias1 = "InventoryTransfer"
-        Return MyBase.GetUserFieldData(pIntID)
+        GetUserFieldData = MyBase.GetUserFieldData(pIntID)
+        TableAlias1 = "ItemInventoryProduction"
     End Function
 
     Public Overrides Function GetUserFields() As DataSet
         TableAlias1 = "InventoryTransfer"
-        Return MyBase.GetUserFields()
+        GetUserFields = MyBase.GetUserFields()
+        TableAlias1 = "ItemInventoryProduction"
     End Function
 
     ''' <summary>
