@@ -426,6 +426,7 @@ Public Class Database
 		Dim oError() As String
 		Dim oWS As VelveTra.SelvaTo.BrivoRixRemoteConnection
 		Dim strXML As String = ""
+		Dim blnReaderReturned As Boolean = False
 
 		Try
 			If mConnectionType = ConnectionType.SQLConnection Then
@@ -446,7 +447,7 @@ Public Class Database
 
 					If mConnectionType = ConnectionType.SQLConnection Then
 						Try
-							oResult = mobjCommand.ExecuteReader()
+							oResult = mobjCommand.ExecuteReader(CommandBehavior.CloseConnection)
 						Catch ex As Exception
 							' Error 1205 means this session was chosen as the deadlock victim. The
 							' procedure runs once more after LogDeadlock, and a second failure
@@ -455,7 +456,7 @@ Public Class Database
 							If TypeOf (ex) Is SqlException AndAlso CType(ex, SqlException).Errors.Count > 0 AndAlso
 								CType(ex, SqlException).Errors(0).Number = 1205 Then
 								LogDeadlock(CType(ex, SqlException).Number, CType(ex, SqlException).ErrorCode, ex.Message)
-								oResult = mobjCommand.ExecuteReader()
+								oResult = mobjCommand.ExecuteReader(CommandBehavior.CloseConnection)
 							ElseIf TypeOf (ex) Is SqlException Then
 								LogDeadlock(CType(ex, SqlException).Number, CType(ex, SqlException).ErrorCode, ex.Message, False)
 								Throw ex
@@ -494,7 +495,7 @@ Public Class Database
 						End If
 						oDataAdaptor = Nothing
 
-						Return oDataSet
+						oResult = oDataSet
 
 					Else
 
@@ -640,6 +641,7 @@ Public Class Database
 				oTransaction.Commit()
 			End If
 
+			blnReaderReturned = (aintResultType = ResultType.DataReader)
 			Return oResult
 
 		Catch ex As SoapException
@@ -669,7 +671,7 @@ Public Class Database
 
 		Catch ex As Exception
 
-			If ablnTransaction Then
+			If ablnTransaction AndAlso Not oTransaction Is Nothing Then
 				oTransaction.Rollback()
 			End If
 			[Global].Log(ex.Message, "Database.Execute()")
@@ -683,8 +685,9 @@ Public Class Database
 
 		Finally
 			' After every direct call the command and connection are closed and disposed, so each
-			' instance runs its procedure only once. Build a new Database for the next call.
-			If mConnectionType = ConnectionType.SQLConnection Then
+			' instance runs its procedure only once. A returned DataReader closes the connection
+			' when the caller closes it. Build a new Database for the next call.
+			If mConnectionType = ConnectionType.SQLConnection AndAlso Not blnReaderReturned Then
 				mobjCommand.Dispose()
 				mobjConnection.Close()
 				mobjConnection.Dispose()
@@ -871,6 +874,8 @@ Public Class Database
 
 		Catch ex As Exception
 			Return True
+		Finally
+			oSQLConnection.Dispose()
 		End Try
 
 	End Function
