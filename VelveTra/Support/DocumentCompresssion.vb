@@ -13,15 +13,15 @@ Namespace Support
 
         ''' <summary>
         ''' AppPath is joined directly to the file name, so it must end in a path separator. For
-        ''' example, C:\Temp\ gives C:\Temp\tempstream_data.bin.
+        ''' example, C:\Temp\ gives C:\Temp\tempstream_data_&lt;unique id&gt;.bin.
         ''' </summary>
         Public Shared AppPath As String = String.Empty
 
         Public Shared Function DecompressStream(ByVal data() As Byte) As Byte()
 
-            ' Every call uses the same fixed file name, so calls must not overlap, or they would
-            ' read or delete each other's data.
-            Dim strTempStreamFile As String = AppPath + "tempstream_data.bin"
+            ' Every call uses its own file name, so overlapping calls do not read or delete
+            ' each other's data.
+            Dim strTempStreamFile As String = AppPath + "tempstream_data_" + Guid.NewGuid().ToString("N") + ".bin"
 
             Try
 
@@ -136,7 +136,7 @@ Namespace Support
         ''' </summary>
         Public Shared Function CompressStream(ByVal fileName As String) As Byte()
 
-            Dim strTempStreamFile As String = AppPath + "tempstream_data.bin"
+            Dim strTempStreamFile As String = AppPath + "tempstream_data_" + Guid.NewGuid().ToString("N") + ".bin"
 
             Try
 
