@@ -13,7 +13,11 @@ Public Class Registry
         If lobjRegistryKey Is Nothing Then
             Return ""
         Else
-            Return lobjRegistryKey.GetValue(tstrRegName)
+            Try
+                Return lobjRegistryKey.GetValue(tstrRegName)
+            Finally
+                lobjRegistryKey.Close()
+            End Try
         End If
 
     End Function
@@ -25,7 +29,11 @@ Public Class Registry
         ' use.
         lobjRegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(tstrRegKey)
 
-        lobjRegistryKey.SetValue(tstrRegName, tstrRegValue)
+        Try
+            lobjRegistryKey.SetValue(tstrRegName, tstrRegValue)
+        Finally
+            lobjRegistryKey.Close()
+        End Try
 
     End Sub
 
