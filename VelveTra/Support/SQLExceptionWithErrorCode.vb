@@ -20,7 +20,7 @@ Public Class SQLExceptionWithErrorCode
 
     Public Sub New(ByVal ErrorMessage As String, ByVal SqlException As SqlException)
 
-        MyBase.New(ErrorMessage, SqlException.InnerException)
+        MyBase.New(ErrorMessage, SqlException)
 
         If SqlException.Message.EndsWith("]") AndAlso SqlException.Message.Contains(" ~[") Then
             m_SQLErrorCode = CInt(SqlException.Message.Substring(SqlException.Message.LastIndexOf(" ~[") + 3, SqlException.Message.Length - (SqlException.Message.LastIndexOf(" ~[") + 3) - 1))
