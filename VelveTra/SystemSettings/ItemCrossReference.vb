@@ -44,7 +44,7 @@ Namespace SystemSettings
             Dim lblnReturnValue As Boolean
             Dim lblnError As Boolean = False
             Dim XMLDoc As XmlDocument
-            Dim reader As XmlTextReader
+            Dim reader As XmlTextReader = Nothing
             Dim xmlString As String
             Dim lintNodeCounter As Integer = 0
             Dim lintLen As Integer = 0
@@ -68,6 +68,8 @@ Namespace SystemSettings
             Catch ex As Exception
                 ' A missing file and malformed XML both end up here and produce the same message.
                 Throw New Exception("Invalid file format")
+            Finally
+                If reader IsNot Nothing Then reader.Close()
             End Try
 
             Try
@@ -86,7 +88,7 @@ Namespace SystemSettings
 
                         TempNode.AppendChild(XMLDoc.ChildNodes(0).ChildNodes(0).CloneNode(False))
 
-                        TempNode.ChildNodes(0).AppendChild(XMLDoc.ChildNodes(0).ChildNodes(0).ChildNodes(0).CloneNode(False))
+                        TempNode.ChildNodes(0).AppendChild(TempNodeList.Item(lintNodeCounter).ParentNode.CloneNode(False))
 
                         ' AppendChild moves the node out of XMLDoc into the wrapper rather than
                         ' copying it.
@@ -127,12 +129,14 @@ Namespace SystemSettings
                     End If
                     lintNodeCounter += 1
                 Loop
+                lblnReturnValue = True
 
 
             Catch ex As Exception
                 ' The first failure ends the loop. Nodes sent before it were already passed to the
                 ' procedure.
                 MsgBox(ex.Message)
+                lblnReturnValue = False
 
             Finally
                 TempDoc = Nothing
@@ -140,6 +144,7 @@ Namespace SystemSettings
                 TempNode = Nothing
 
             End Try
+            Return lblnReturnValue
 
         End Function
     End Class
