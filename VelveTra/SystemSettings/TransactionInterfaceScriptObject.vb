@@ -70,6 +70,7 @@ Namespace SystemSettings
             m_ConnectString = pConnectString
             m_TransactionInterfaceID = pTransactionInterfaceID
             m_TransactionInterfaceTypeID = pTransactionInterfaceTypeID
+            m_Progress = pProgress
             ApplicationFileName = pApplicationFileName
             FolderName = pFolder
             ExecutableFile = pExecutableFile
