@@ -38,16 +38,17 @@ Public Class UserFeedback
                 Dim lFile As FileInfo
                 lFile = New FileInfo(pStrAttachment)
                 strFileName = lFile.Name
-                Dim lFs As IO.FileStream = New IO.FileStream(pStrAttachment, FileMode.Open, FileAccess.Read)
-                ' The upper bound is Length - 1, so a 10-byte file gets indices 0 to 9 and an
-                ' empty file gets a zero-length array.
-                Dim myData As Byte() = New Byte((lFs.Length - 1)) {}
-                lFs.Read(myData, 0, lFs.Length)
-                ' Base64 turns every 3 bytes into 4 characters, so a 300 KB file is sent as about
-                ' 400 KB of text.
-                strAttachmentbase64 = Convert.ToBase64String(myData)
-                myData = Nothing
-                lFs.Close()
+                Using lFs As IO.FileStream = New IO.FileStream(pStrAttachment, FileMode.Open, FileAccess.Read)
+                    ' The upper bound is Length - 1, so a 10-byte file gets indices 0 to 9 and an
+                    ' empty file gets a zero-length array.
+                    Dim myData As Byte() = New Byte((lFs.Length - 1)) {}
+                    lFs.Read(myData, 0, lFs.Length)
+                    ' Base64 turns every 3 bytes into 4 characters, so a 300 KB file is sent as about
+                    ' 400 KB of text.
+                    strAttachmentbase64 = Convert.ToBase64String(myData)
+                    myData = Nothing
+                    lFs.Close()
+                End Using
             End If
 
             ' Only the bare file name is sent, never the local path. With no attachment, both the
