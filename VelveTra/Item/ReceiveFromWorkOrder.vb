@@ -92,11 +92,13 @@ Namespace Item
 #Region "User Fields"
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
       TableAlias1 = "InventoryTransfer"
-      Return (MyBase.GetUserFieldData(pIntID))
+      GetUserFieldData = MyBase.GetUserFieldData(pIntID)
+      TableAlias1 = "ReceiveFromWorkOrder"
     End Function
     Public Overrides Function GetUserFields() As DataSet
       TableAlias1 = "InventoryTransfer"
-      Return (MyBase.GetUserFields)
+      GetUserFields = MyBase.GetUserFields
+      TableAlias1 = "ReceiveFromWorkOrder"
     End Function
     Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As DataSet)
       TableAlias1 = "InventoryTransfer"

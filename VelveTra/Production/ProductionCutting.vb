@@ -241,14 +241,16 @@ Namespace Production
 
 			TableAlias1 = "InventoryTransfer"
 
-			Return MyBase.GetUserFieldData(pIntID)
+			GetUserFieldData = MyBase.GetUserFieldData(pIntID)
+			TableAlias1 = "ItemInventoryProduction"
 
 		End Function
 
 		Public Overrides Function GetUserFields() As DataSet
 
 			TableAlias1 = "InventoryTransfer"
-			Return MyBase.GetUserFields()
+			GetUserFields = MyBase.GetUserFields()
+			TableAlias1 = "ItemInventoryProduction"
 
 
 		End Function

@@ -73,15 +73,17 @@ Namespace ContractManagement.Preliminary
 
         End Function
         Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As System.Data.DataSet
-            ' The user-field getters leave TableAlias1 as "ContractPrelimListing" afterwards.
-            ' Later calls on this instance that use TableAlias1 will see that alias.
+            ' The user-field getters switch TableAlias1 to "ContractPrelimListing" for the base
+            ' call and set "ContractListing" back afterwards.
             TableAlias1 = "ContractPrelimListing"
-            Return MyBase.GetUserFieldData(pIntID)
+            GetUserFieldData = MyBase.GetUserFieldData(pIntID)
+            TableAlias1 = "ContractListing"
         End Function
 
         Public Overrides Function GetUserFields() As System.Data.DataSet
             TableAlias1 = "ContractPrelimListing"
-            Return MyBase.GetUserFields()
+            GetUserFields = MyBase.GetUserFields()
+            TableAlias1 = "ContractListing"
         End Function
 
         Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As System.Data.DataSet)
