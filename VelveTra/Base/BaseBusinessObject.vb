@@ -254,7 +254,7 @@ Public MustInherit Class BaseBusinessObject
         If StoredProcImport = "" Then
             Throw New Exception("This object does not support Import functionality")
         End If
-        Dim reader As IO.StreamReader
+        Dim reader As IO.StreamReader = Nothing
         Dim sw As IO.StreamWriter
         Dim doc As XmlDocument
         Dim root As XmlElement
@@ -286,6 +286,8 @@ Public MustInherit Class BaseBusinessObject
             ' Any failure to open or parse the file, a missing file included, surfaces as this one
             ' message.
             Throw New Exception("Invalid file format")
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
         recordcount = 0
         ErrorCount = 0

@@ -59,6 +59,7 @@ Public Class Language
         db.Execute(Support.Database.ResultType.Scalar, False, True)
         lobjXMLDoc = Nothing
         db = Nothing
+        Return True
 
     End Function
 
