@@ -96,6 +96,11 @@ Public Class ManagementJobTests
             Assert.Equal("Gate code", lobjFields.Rows(0)("Label"))
             Assert.Equal("4711", lobjFields.Rows(0)("Value"))
             Assert.Equal(25000.0, CDbl(lobjFields.Rows(1)("Value")))
+
+            ' An object that reads its user fields under another alias has its own back for the next call.
+            Dim lobjTransfer As New VelveTra.Item.ItemTransfer("tester", lobjStandIn.Url)
+            lobjTransfer.GetUserFields()
+            Assert.Equal("ItemInventoryTransferObject", lobjTransfer.GetByID(1).DataSetName)
         End Using
     End Sub
 
@@ -160,6 +165,17 @@ Public Class ManagementJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NestingResultIsSavedWithItsEndZoneSetting()
+        Using lobjStandIn As New StandIn
+            Dim lobjNesting As New ContractManagement.ContractNesting("tester", lobjStandIn.Url)
+
+            lobjNesting.Insert(ContractManagement.ContractNesting.enuNestSourceType.PrelimListing, 1, "B1", 0, 3, 2.5, 100, True, 1)
+
+            Assert.Contains("@GripendZone=100, @NonUseEndZone=0,", lobjStandIn.Log)
+        End Using
+    End Sub
+
     ' ---- the rules the jobs rest on ----
 
     <Fact>
@@ -204,6 +220,10 @@ Public Class ManagementJobTests
 
             Dim lex As Exception = Assert.ThrowsAny(Of Exception)(Function() lobjCustomer.Import(Path.Combine(lobjStandIn.FeedbackFolder, "missing.xml")))
             Assert.Equal("Invalid file format", lex.Message)
+
+            ' A failed price import says so.
+            Dim lobjItem As New VelveTra.Item.Item("tester", lobjStandIn.Url)
+            Assert.Equal("False", lobjItem.ImportUnitPrices(Path.Combine(lobjStandIn.FeedbackFolder, "missing.xml")))
         End Using
     End Sub
 
