@@ -90,7 +90,7 @@ Public Class Database
                         If tobjException.Number = 4060 Then
                             'Database either does not exist or login failed
                             'Check which to return a user feidly errror
-                            If DatabaseExsists(tstrConnectString) = False Then
+                            If DatabaseExists(tstrConnectString) = False Then
                                 Dim oException As New Exception("Cannot open the database.  Database does not exist.")
                                 Throw oException
                             Else
@@ -839,7 +839,7 @@ Public Class Database
 	''' Looks the catalog name up in SysDatabases on master. Any failure returns True, so the caller
 	''' reports a login failure rather than a missing database.
 	''' </summary>
-	Private Function DatabaseExsists(ByVal pConnectionString As String) As Boolean
+	Private Function DatabaseExists(ByVal pConnectionString As String) As Boolean
 		'Used to check whether the database exists or user does not have permission
 		Dim oSQLConnection As New SqlConnection
 		Dim oSQLDataAdaptor As SqlDataAdapter
