@@ -114,13 +114,13 @@ Public Class SectionWizard
     ''' cell of the result is returned as a Boolean.
     ''' </summary>
     Public Overrides Function Import(ByVal pXMLFileName As String, Optional ByVal pBatchSize As Integer = 1, Optional ByVal tarrParameters() As Object = Nothing) As Boolean
-        Dim XMLDoc As New XmlTextReader(pXMLFileName)
-        XMLDoc.XmlResolver = Nothing
+        Dim lrdrXml As New XmlTextReader(pXMLFileName)
+        lrdrXml.XmlResolver = Nothing
         Dim ldocXml As New XmlDocument
         Try
-            ldocXml.Load(XMLDoc)
+            ldocXml.Load(lrdrXml)
         Finally
-            XMLDoc.Close()
+            lrdrXml.Close()
         End Try
 
         Dim Db As Support.Database
