@@ -118,16 +118,14 @@ Namespace Customers
             ' The base user-field call runs against the InventoryTransfer alias rather than
             ' SalesOrderDelivery.
             TableAlias1 = "InventoryTransfer"
-            Dim objData As System.Data.DataSet = MyBase.GetUserFieldData(pIntID)
+            GetUserFieldData = MyBase.GetUserFieldData(pIntID)
             TableAlias1 = "SalesOrderDelivery"
-            Return objData
         End Function
 
         Public Overrides Function GetUserFields() As System.Data.DataSet
             TableAlias1 = "InventoryTransfer"
-            Dim objData As System.Data.DataSet = MyBase.GetUserFields()
+            GetUserFields = MyBase.GetUserFields()
             TableAlias1 = "SalesOrderDelivery"
-            Return objData
         End Function
 
         Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As System.Data.DataSet)

@@ -39,15 +39,13 @@ Namespace Item
     ''' </summary>
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
       TableAlias1 = "InventoryTransfer"
-      Dim objUserFieldData As DataSet = MyBase.GetUserFieldData(pIntID)
+      GetUserFieldData = MyBase.GetUserFieldData(pIntID)
       TableAlias1 = "ItemInventoryExchange"
-      Return (objUserFieldData)
     End Function
     Public Overrides Function GetUserFields() As DataSet
       TableAlias1 = "InventoryTransfer"
-      Dim objUserFields As DataSet = MyBase.GetUserFields
+      GetUserFields = MyBase.GetUserFields
       TableAlias1 = "ItemInventoryExchange"
-      Return (objUserFields)
     End Function
     Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As DataSet)
       TableAlias1 = "InventoryTransfer"

@@ -43,15 +43,13 @@ Namespace Item
 
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
       TableAlias1 = "InventoryTransfer"
-      Dim dsUserFieldData As DataSet = MyBase.GetUserFieldData(pIntID)
+      GetUserFieldData = MyBase.GetUserFieldData(pIntID)
       TableAlias1 = "ItemInventoryTransfer"
-      Return dsUserFieldData
     End Function
     Public Overrides Function GetUserFields() As DataSet
       TableAlias1 = "InventoryTransfer"
-      Dim dsUserFields As DataSet = MyBase.GetUserFields
+      GetUserFields = MyBase.GetUserFields
       TableAlias1 = "ItemInventoryTransfer"
-      Return dsUserFields
     End Function
     Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As DataSet)
       TableAlias1 = "InventoryTransfer"

@@ -52,15 +52,13 @@ Namespace Item
     ''' </summary>
     Public Overrides Function GetUserFieldData(ByVal pIntID As Integer) As DataSet
       TableAlias1 = "InventoryTransfer"
-      Dim objResult As DataSet = MyBase.GetUserFieldData(pIntID)
+      GetUserFieldData = MyBase.GetUserFieldData(pIntID)
       TableAlias1 = "ItemInventoryTransfer"
-      Return (objResult)
     End Function
     Public Overrides Function GetUserFields() As DataSet
       TableAlias1 = "InventoryTransfer"
-      Dim objResult As DataSet = MyBase.GetUserFields
+      GetUserFields = MyBase.GetUserFields
       TableAlias1 = "ItemInventoryTransfer"
-      Return (objResult)
     End Function
     Public Overrides Sub UpdateUserFieldData(ByVal tintEntityID As Integer, ByVal objDataSet As DataSet)
       TableAlias1 = "InventoryTransfer"
