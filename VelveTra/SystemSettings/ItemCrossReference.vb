@@ -136,7 +136,6 @@ Namespace SystemSettings
                 ' The first failure ends the loop. Nodes sent before it were already passed to the
                 ' procedure.
                 MsgBox(ex.Message)
-                lblnReturnValue = False
 
             Finally
                 TempDoc = Nothing

@@ -47,7 +47,6 @@ Public Class UserFeedback
                     ' 400 KB of text.
                     strAttachmentbase64 = Convert.ToBase64String(myData)
                     myData = Nothing
-                    lFs.Close()
                 End Using
             End If
 
