@@ -84,7 +84,7 @@ namespace TALLENEX.Applications.Cam
                     }
 
                     // The members are set only when everything parsed; otherwise CopeVariables
-                    // stays null.
+                    // stays empty.
                     if (valid)
                     {
                         // The segment is valid, and hence we can initialize our class members
@@ -100,7 +100,7 @@ namespace TALLENEX.Applications.Cam
         internal bool Valid { get; set; }
         internal CopeSide CopeSide { get; set; }
         internal string CopePatternID { get; set; }
-        internal List<Tuple<string, double>> CopeVariables { get; set; }
+        internal List<Tuple<string, double>> CopeVariables { get; set; } = new List<Tuple<string, double>>();
 
         /// <summary>
         /// Gives "Side|PatternID|name=value|...|", always ending in '|'. For example, Left, pattern

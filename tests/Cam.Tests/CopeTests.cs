@@ -244,6 +244,7 @@ namespace Cam.Tests
             var broken = new CopeCommentBlock(new List<string> { "** BRIVORIX_BEGIN_CUTS", "** Left|" + CopeLibrary.IDNotchSquareWebFrontTop_I + "|", "** Left|Nope|", "** BRIVORIX_END_CUTS", "** Left|Nope|" });
             Assert.False(broken.Valid);
             Assert.Equal(2, broken.ParsedCommentLines.Count);
+            Assert.Equal(4, broken.CommentLineStrings.Count); // the invalid line is written back, not a crash
             Assert.Throws<FormatException>(() => Beam().AddCopes(broken));
             var noVariable = new CopeCommentBlock(new List<string> { "** BRIVORIX_BEGIN_CUTS", "** Left|" + CopeLibrary.IDNotchSquareWebFrontTop_I + "|n=3|" });
             Assert.True(noVariable.Valid);
