@@ -43,9 +43,8 @@ namespace TALLENEX.Applications.Cam
 
             //  Optional rounds
             mMidNotchSquareRatholeEdgePatternProfileBot[1] = mMidNotchSquareRatholeEdgePatternProfileBot[1].CloneAndSetOptional();
-            // Indexes 1 to 3 are the two arcs and the horizontal edge between them, so both rounds
-            // and the flat edge are optional. Clones keep the shared edge objects unchanged.
-            mMidNotchSquareRatholeEdgePatternProfileBot[2] = mMidNotchSquareRatholeEdgePatternProfileBot[2].CloneAndSetOptional();
+            // Indexes 1 and 3 are the two arcs; the horizontal edge between them, the notch floor,
+            // stays required. Clones keep the shared edge objects unchanged.
             mMidNotchSquareRatholeEdgePatternProfileBot[3] = mMidNotchSquareRatholeEdgePatternProfileBot[3].CloneAndSetOptional();
    
     
@@ -62,7 +61,6 @@ namespace TALLENEX.Applications.Cam
             mMidNotchSquareRatholeEdgePatternProfileTop[1] = mMidNotchSquareRatholeEdgePatternProfileTop[1].CloneAndSetOptional();
             // The same optional indexes as the bottom path, so the two lists must keep the same
             // element order.
-            mMidNotchSquareRatholeEdgePatternProfileTop[2] = mMidNotchSquareRatholeEdgePatternProfileTop[2].CloneAndSetOptional();
             mMidNotchSquareRatholeEdgePatternProfileTop[3] = mMidNotchSquareRatholeEdgePatternProfileTop[3].CloneAndSetOptional();
         
             
