@@ -29,9 +29,10 @@ namespace FeniceWriter
 
         /// <summary>
         /// Nothing is written past the file creation when there are no pieces, so an empty file
-        /// results. Any exception is caught and reported to the console, never rethrown.
+        /// results. Any exception is caught and reported to the console, never rethrown; the result
+        /// is false then, and when no folder can be found for the file.
         /// </summary>
-        public void Output(string outputFileName)
+        public bool Output(string outputFileName)
         {
             try
             {
@@ -40,7 +41,7 @@ namespace FeniceWriter
                 // A null directory, as for a root path, stops output before any file is opened.
                 if (!SetUpOutputDirectory(strDirectoryPath))
                 {
-                    return;
+                    return false;
                 }
 
                 using (StreamWriter streamOutputFile = new StreamWriter(outputFileName))
@@ -64,7 +65,9 @@ namespace FeniceWriter
             catch (Exception e)
             {
                 Console.WriteLine(Properties.Resources.ErrorOutputtingFile, e.Message);
+                return false;
             }
+            return true;
         }
 
         /// <summary>

@@ -44,8 +44,8 @@ namespace Start
             string mark = args.Length > 4 ? args[4] : piece.Header.PieceNumber;
             var data = new AlsavanData();
             data.Pieces.Add(new MapDstvPieceToFenicePiece(piece, contract, mark, machine).Map());
-            new FeniceWriter.FeniceWriter(data, contract, mark, machine).Output(args[2]);
-            return 0;
+            // Output prints its own message when a write fails.
+            return new FeniceWriter.FeniceWriter(data, contract, mark, machine).Output(args[2]) ? 0 : 1;
         }
     }
 }

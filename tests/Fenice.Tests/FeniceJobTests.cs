@@ -37,7 +37,7 @@ namespace Fenice.Tests
                 ParseXMLFile machine = DefaultMachine();
                 var data = new AlsavanData();
                 data.Pieces.Add(new MapDstvPieceToFenicePiece(dstv, "C100", "B1", machine).Map());
-                new FeniceWriter.FeniceWriter(data, "C100", "B1", machine).Output(fnc);
+                Assert.True(new FeniceWriter.FeniceWriter(data, "C100", "B1", machine).Output(fnc));
                 return File.ReadAllLines(fnc);
             }
             finally
@@ -61,6 +61,10 @@ namespace Fenice.Tests
             Assert.Contains("[MARK] X500  N:B1", lines);
             Assert.Contains("[LEAD]   TS68 DB  X1000.00 Y100.00 DN65  EC-1.5", lines);
             Assert.Contains("[CUT]   DB X3000.00 Y100.00", lines);
+
+            string notAFolder = Path.GetTempFileName();
+            Assert.False(new FeniceWriter.FeniceWriter(new AlsavanData(), "C100", "B1", DefaultMachine()).Output(Path.Combine(notAFolder, "B1.fnc")));
+            File.Delete(notAFolder);
         }
 
         [Fact]
