@@ -4,17 +4,17 @@ Imports VelveTra.Support
 Namespace Nesting
 ''' <summary>
 ''' Nest settings with an optional workstation override. ProductionWorkStationID and the cached
-''' blade, end zone and gap values live on the instance, so they carry over from Update to later
-''' GetByID calls.
+''' blade, end zone and gap values live on the instance, so they carry over from Update to the
+''' next GetByID call.
 ''' </summary>
 Public Class Nesting
     Inherits BaseBusinessObject
 #Region " Class Member Declarations "
     Public ProductionWorkStationID As Integer
     Public workstationvalueset As Boolean
-    Public workstationsawblade As Double
-    Public workstationendzone As Double
-    Public workstationAngleFillerGap As Double
+    Public workstationsawblade As Object
+    Public workstationendzone As Object
+    Public workstationAngleFillerGap As Object
 #End Region
 #Region " Methods "
     Public Sub New(ByVal tstrUserName As String, ByVal tstrConnectString As String)
@@ -75,11 +75,12 @@ Public Class Nesting
             Dim objDataSet As DataSet
             objDataSet = Me.GetByWorkstationID(tintEntityID, ProductionWorkStationID, tblnCancelRecentlyUsed)
             ' After an Update that had to add the workstation column, the values saved then
-            ' replace those read back, so the caller sees what it just saved. Row 0 must exist.
+            ' replace those read back once, so the caller sees what it just saved. Row 0 must exist.
             If workstationvalueset Then
                 objDataSet.Tables(0).Rows(0)("SawBladeThick") = workstationsawblade
                 objDataSet.Tables(0).Rows(0)("GripEndZone") = workstationendzone
                 objDataSet.Tables(0).Rows(0)("AngleFillerGap") = workstationAngleFillerGap
+                workstationvalueset = False
             End If
             Return objDataSet
         End If
@@ -110,13 +111,12 @@ Public Class Nesting
         ' ProductionWorkstationID column written below.
         If CType(tobjDataSet, DataSet).Tables(0).Columns.Contains("ProductionWorkStationID") Then
             CType(tobjDataSet, DataSet).Tables(0).Rows(0)("ProductionWorkstationID") = Me.ProductionWorkStationID
+            workstationvalueset = False
         Else
             'add it
             CType(tobjDataSet, DataSet).Tables(0).Columns.Add("ProductionWorkstationID")
             CType(tobjDataSet, DataSet).Tables(0).Rows(0)("ProductionWorkstationID") = Me.ProductionWorkStationID
             workstationvalueset = True
-            ' These are implicit conversions to Double, so a DBNull in any of the three columns
-            ' throws.
             workstationsawblade = CType(tobjDataSet, DataSet).Tables(0).Rows(0)("SawBladeThick")
             workstationendzone = CType(tobjDataSet, DataSet).Tables(0).Rows(0)("GripEndZone")
             workstationAngleFillerGap = CType(tobjDataSet, DataSet).Tables(0).Rows(0)("AngleFillerGap")
