@@ -63,7 +63,7 @@ Namespace Customers
             Return CType(objDatabase.Execute(Database.ResultType.DataSet, , True), DataSet)
         End Function
 
-        Public Function InsertContractMilestoneSchedule(ByVal pSalesOrderID As Integer, ByVal pContractInvoiceScheduleID As Integer, ByVal pActualUnitPrice As Integer) As Integer
+        Public Function InsertContractMilestoneSchedule(ByVal pSalesOrderID As Integer, ByVal pContractInvoiceScheduleID As Integer, ByVal pActualUnitPrice As Double) As Integer
             Dim lobjDatabase As Database
 
             lobjDatabase = New Database("p_obj_sales_order_item_contract_invoice_schedule", MyBase.ConnectString, True)
