@@ -143,6 +143,7 @@ namespace BrivoRixRemoteConnection
             context.Response.ContentType = "text/xml; charset=utf-8";
             byte[] bytes = stream.ToArray();
             context.Response.ContentLength64 = bytes.Length;
+            Console.Out.Flush();   // the call's log line goes out before its answer
             context.Response.OutputStream.Write(bytes, 0, bytes.Length);
             context.Response.OutputStream.Close();
         }

@@ -176,6 +176,39 @@ Public Class ManagementJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NestingSettingsOfAWorkstationAreReadBackAsLastSaved()
+        Using lobjStandIn As New StandIn
+            Dim lobjNesting As New Nesting.Nesting("tester", lobjStandIn.Url)
+            lobjNesting.ProductionWorkStationID = 5
+            Dim lobjSettings As New DataSet("NestingObject")
+            lobjSettings.Tables.Add("Nesting").Columns.AddRange({New DataColumn("NestingID"), New DataColumn("SawBladeThick"), New DataColumn("GripEndZone"), New DataColumn("AngleFillerGap")})
+            lobjSettings.Tables(0).Rows.Add(1, DBNull.Value, 100, 2)
+            Dim lobjOther As DataSet = lobjSettings.Clone()
+            lobjOther.Tables(0).Rows.Add(2, 4, 90, 5)
+
+            lobjNesting.Update(lobjSettings)                ' adds the workstation column; the blade is left empty
+            lobjSettings.Tables(0).Rows(0)("AngleFillerGap") = 3
+            lobjNesting.Update(lobjSettings)                ' a later save, the column now there
+            Assert.Equal("3", lobjNesting.GetByID(1).Tables(0).Rows(0)("AngleFillerGap"))
+
+            lobjNesting.Update(lobjOther)
+            Assert.Equal("5", lobjNesting.GetByID(2).Tables(0).Rows(0)("AngleFillerGap"))
+            Assert.Equal("3", lobjNesting.GetByID(1).Tables(0).Rows(0)("AngleFillerGap"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MilestoneInvoiceValueIsSentWithItsCents()
+        Using lobjStandIn As New StandIn
+            Dim lobjSalesOrderItem As New SalesOrderItem("tester", lobjStandIn.Url)
+
+            lobjSalesOrderItem.InsertContractMilestoneSchedule(1, 2, 1234.56)
+
+            Assert.Contains("@ActualInvoiceValue=1234.56)", lobjStandIn.Log)
+        End Using
+    End Sub
+
     ' ---- the rules the jobs rest on ----
 
     <Fact>
